@@ -852,14 +852,19 @@ namespace norvaNix
                 if (m_workingDirectory != null)
                     m_proc.StartInfo.WorkingDirectory = m_workingDirectory;
 
-                if (!m_proc.Start())
-                    return false;
+                // The process Exited handler waits on this lock, so it never runs before the
+                // recording thread exists.
+                lock (m_proc)
+                {
+                    if (!m_proc.Start())
+                        return false;
 
-                // Started is raised before output recording begins, so a listener sees Started
-                // before any OutputLine event.
-                RaiseStartedEvent(StartTime);
+                    // Started is raised before output recording begins, so a listener sees Started
+                    // before any OutputLine event.
+                    RaiseStartedEvent(StartTime);
 
-                StartOutputRecording();
+                    StartOutputRecording();
+                }
 
                 // In command interpreter mode the command is typed into the interpreter's standard
                 // input: echo is turned off, the full command line is sent, then "exit" so the
@@ -1079,10 +1084,12 @@ namespace norvaNix
             }
             finally
             {
-                // ReadProcessOutput is called again here, on the thread that raises the process
-                // Exited event, so lines still buffered when the process ends are read before
-                // Exited is raised; the recording thread is aborted only afterwards.
-                ReadProcessOutput();
+                // The recording thread reads the output to its end, so lines still buffered when
+                // the process ends are read before Exited is raised; it is waited for here rather
+                // than read a second time from this thread.
+                lock (m_proc) { }
+                if (m_threadRec != null)
+                    m_threadRec.Join();
 
                 StopOutputRecording();
 
