@@ -253,6 +253,21 @@ Public Class Ticket
         End Set
     End Property
 
+    Private _Caisse As EntityRef(Of EStats.Caisse)
+
+    <Association(Name:="Caisse_Ticket", Storage:="_Caisse", ThisKey:="idCaisse", OtherKey:="id", IsForeignKey:=True)> _
+    Public Property Caisse() As EStats.Caisse
+        Get
+            Return Me._Caisse.Entity
+        End Get
+        Set(ByVal value As EStats.Caisse)
+            Me.SendPropertyChanging()
+            Me._Caisse.Entity = value
+            If (Not (value) Is Nothing) Then Me._idCaisse = value.id
+            Me.SendPropertyChanged("Caisse")
+        End Set
+    End Property
+
     Public Event PropertyChanging As PropertyChangingEventHandler Implements System.ComponentModel.INotifyPropertyChanging.PropertyChanging
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
