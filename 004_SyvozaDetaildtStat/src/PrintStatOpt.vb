@@ -1,5 +1,5 @@
 Imports Syvoza.slCommun
-Friend Class PrintStatOpt : Inherits cPrinterOpt
+Public Class PrintStatOpt : Inherits cPrinterOpt
     Public printDetail As Boolean
     Public expandMag As Boolean
     ''' <summary>

@@ -440,19 +440,19 @@ Partial Public Class frmStatRecherche
 
                     ' A linear search for each grid row; when keys repeat, the first matching
                     ' stock entry is used.
-                    istal = dbResult.FirstOrDefault(Function(x) x.idArt = CInt(row(ColDef.IdArt)) _
+                    istal = dbResult.FirstOrDefault(Function(x) x.id = CInt(row(ColDef.IdArt)) _
                                                             AndAlso x.idMag = CInt(row(ColDef.IdMag)))
                 Else
-                    istal = dbResult.FirstOrDefault(Function(x) x.idMod = CInt(row(ColDef.IdMod)) _
+                    istal = dbResult.FirstOrDefault(Function(x) x.id = CInt(row(ColDef.IdMod)) _
                                                             AndAlso x.idMag = CInt(row(ColDef.IdMag)))
                 End If
             Else
                 If chkNoCumul.Checked Then
 
-                    istal = dbResult.FirstOrDefault(Function(x) x.idArt = CInt(row(ColDef.IdArt)))
+                    istal = dbResult.FirstOrDefault(Function(x) x.id = CInt(row(ColDef.IdArt)))
 
                 Else
-                    istal = dbResult.FirstOrDefault(Function(x) x.idMod = CInt(row(ColDef.IdMod)))
+                    istal = dbResult.FirstOrDefault(Function(x) x.id = CInt(row(ColDef.IdMod)))
                 End If
 
             End If

@@ -59,6 +59,40 @@ Partial Public Class frmStatRecherche
         IdFourn
         IdMag
         LastCol
+        ' The same columns under the names frmStatRecherche.3.vb uses
+        CodeB_EAN = EAN
+        NomMod = Model
+        Couleur = Coul
+        Taille = Tail
+        CritMod = Criteres
+        ObsMod = Observation
+        RefMod = Reference
+        NomMag = Mag
+        QttCol = QttA
+        QttRetroColResultat = QttARetro
+        QttNetCol = QttV
+        StockColResultat = QttS
+        NbrSemCol = NbrSem
+        VarPaCol = Ratio
+        PuMoyPaCol = PAM
+        PaTotCol = PAT
+        PvCourantTotCol = PVTA
+        TauxMargeCol = MargeA
+        PremEntCol = DatePremierA
+        DernEntCol = DateDernierA
+        LastQttRecueCol = DerniereQttRecue
+        PuTtcMoyCol = PVM
+        PvTotCol = PVT
+        PaTotNetCol = PATV
+        TauxMargeVteCol = MargeV
+        RemiseTotCol = RemiseMontant
+        PcRemiseCol = PRemise
+        PvHtTotCol = CAHT
+        TvaTotCol = Gain
+        PremVteCol = DatePremiereV
+        DernVteCol = DateDerniereV
+        PatStockCol = MontantStock
+        PvhStockCol = PrixVenteStock
     End Enum
 
     Private Enum GroupColsEnum

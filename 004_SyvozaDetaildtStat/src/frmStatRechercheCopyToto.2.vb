@@ -154,8 +154,6 @@ Partial Public Class frmStatRechercheCopyToto
     Private listGroupHideFourn As ListItem() = {New ListItem("Aucun", 0),
                                                 New ListItem("Catégories", 3)}
 
-    Private Property frmS As frmStatus = New frmStatus()
-
     Private _optPrepareCommande As New OptionsPreparationCommande
 
 #End Region

@@ -12,7 +12,7 @@ Imports C1.Win.C1FlexGrid
 Partial Public Class frmStatRechercheCopyToto
     Inherits frmBaseRech
 
-    Private WithEvents frmS As frmStatus
+    Private WithEvents frmS As New frmStatus
 
     Protected Overrides Function PostProcessSearch() As Boolean
         ' Restore the grouping choice saved for this screen once the search has finished.
