@@ -55,6 +55,7 @@ create table dbo.posteright (
 );
 
 insert into dbo.globalopt (cle, valeur) values
-    ('MultipleTVA', '1'), ('UseLongueur', '0'), ('UsePR', '1'), ('QttDecimales', '0');
+    ('MultipleTVA', '1'), ('UseLongueur', '0'), ('UsePR', '1'), ('QttDecimales', '0'),
+    ('DateDebutExerciceFiscal', '2026-01-01');
 insert into dbo.codepostal (code, ville) values
     ('75001', 'Paris'), ('69001', 'Lyon'), ('13001', 'Marseille');

@@ -421,12 +421,12 @@ Partial Public Class frmVentesEvolutionBase
                 Case nbrPeriodEnum.Dates
                     rbPeriodes.Checked = True
             End Select
-            udPeriode1.StartDate = slBase.defs.gDialogOptMgr.GetOption(Me, "du1", Now.ToShortDateString)
-            udPeriode1.EndDate = slBase.defs.gDialogOptMgr.GetOption(Me, "au1", Now.ToShortDateString)
-            udPeriode2.StartDate = slBase.defs.gDialogOptMgr.GetOption(Me, "du2", Now.ToShortDateString)
-            udPeriode2.EndDate = slBase.defs.gDialogOptMgr.GetOption(Me, "au2", Now.ToShortDateString)
-            udPeriode3.StartDate = slBase.defs.gDialogOptMgr.GetOption(Me, "du3", Now.ToShortDateString)
-            udPeriode3.EndDate = slBase.defs.gDialogOptMgr.GetOption(Me, "au3", Now.ToShortDateString)
+            udPeriode1.StartDate(slBase.defs.gDialogOptMgr.GetOption(Me, "du1", Now.ToShortDateString))
+            udPeriode1.EndDate(slBase.defs.gDialogOptMgr.GetOption(Me, "au1", Now.ToShortDateString))
+            udPeriode2.StartDate(slBase.defs.gDialogOptMgr.GetOption(Me, "du2", Now.ToShortDateString))
+            udPeriode2.EndDate(slBase.defs.gDialogOptMgr.GetOption(Me, "au2", Now.ToShortDateString))
+            udPeriode3.StartDate(slBase.defs.gDialogOptMgr.GetOption(Me, "du3", Now.ToShortDateString))
+            udPeriode3.EndDate(slBase.defs.gDialogOptMgr.GetOption(Me, "au3", Now.ToShortDateString))
             ' Every colMenu value gets an entry here, defaulting to visible. SaveDialogOptions
             ' reads each key by indexer and relies on all of them being present.
             For Each v As colMenu In [Enum].GetValues(GetType(colMenu))

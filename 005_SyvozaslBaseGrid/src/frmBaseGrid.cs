@@ -8,7 +8,7 @@ namespace Syvoza.slBaseGrid;
 
 public partial class frmBaseGrid : frmBaseDlg
 {
-    private IEnumerable<Row> NodeRows()
+    protected IEnumerable<Row> NodeRows()
     {
         // With no data rows nothing is yielded, and the first and last row bounds are never read.
         if (dataRows == 0)
@@ -42,7 +42,7 @@ public partial class frmBaseGrid : frmBaseDlg
         }
     }
 
-    private IEnumerable<Row> CheckedRows()
+    protected IEnumerable<Row> CheckedRows()
     {
         int last = lastDataRow;
         for (int i = firstDataRow; i <= last; i++)

@@ -128,3 +128,30 @@ Public Class cModInfo
         ModelFullDesc = If(l.Count = 0, "", String.Format("{0} - {1} ({2} / {3})", l(0)))
     End Sub
 End Class
+
+''' <summary>
+''' Options datées de l'installation (dbo.globalOpt, clé = nom de l'option, date en aaaa-mm-jj) :
+''' début de l'exercice fiscal, dernière clôture, archivage.
+''' </summary>
+Public Class cMiscOpt
+    Public Enum MiscOpt
+        DateDebutExerciceFiscal
+        LastClotureDate
+        ArchivedToDate
+    End Enum
+
+    Public Shared Function GetOption(ByVal opt As MiscOpt) As Object
+        Return Valeur("SELECT valeur FROM dbo.globalOpt WHERE cle = @p0", opt.ToString())
+    End Function
+
+    ''' <summary>La date enregistrée ; Nothing (Date.MinValue) si l'option n'est pas posée.</summary>
+    Public Shared Function GetDateOption(ByVal opt As MiscOpt) As Date
+        Dim v = GetOption(opt)
+        Return If(v Is Nothing, Nothing, Date.ParseExact(CStr(v), "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture))
+    End Function
+
+    Public Shared Sub SetDateOption(ByVal opt As MiscOpt, ByVal value As Date)
+        Executer("DELETE FROM dbo.globalOpt WHERE cle = @p0", opt.ToString())
+        Executer("INSERT INTO dbo.globalOpt (cle, valeur) VALUES (@p0, @p1)", opt.ToString(), value.ToString("yyyy-MM-dd"))
+    End Sub
+End Class

@@ -133,3 +133,14 @@ Friend Module StVtDb
         Return r
     End Function
 End Module
+
+''' <summary>Regroupements des statistiques par fournisseur et catégorie (ordre des groupes de la grille).</summary>
+Public Class StatFourn
+    Public Enum TypeGrp
+        PasTriParFournisseur = 0
+        TriParFournisseur = 1
+        TriFournisseurCategorie = 2
+        TriParCategorie = 3
+        TriCategorieFournisseur = 4
+    End Enum
+End Class
