@@ -154,9 +154,9 @@ Partial Public Class frmStatRechercheCopyToto
             StepProgressBar(i / (fgResult.Rows.Count - 1))
             With fgResult.Rows(i)
               ' Each StockResult id is an article id or a model id, depending on the grouping
-              ' chosen above. It is matched against col_idArt, so that column must hold the same
-              ' kind of id.
-              Dim thisRS = StockList.FirstOrDefault(Function(ss) ss.id = fgResult(i, col_idArt))
+              ' chosen above. It is matched against column nbrSemStock (0 or 54), which holds the
+              ' same kind of id.
+              Dim thisRS = StockList.FirstOrDefault(Function(ss) ss.id = fgResult(i, nbrSemStock))
               .Item(25) = thisRS.qtt
               .Item(45) = thisRS.pat
               ' With zero stock, pvt / qtt would divide by zero, so the plain average sale price

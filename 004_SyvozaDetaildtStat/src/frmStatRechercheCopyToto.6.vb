@@ -111,8 +111,8 @@ Partial Public Class frmStatRechercheCopyToto
                     ' The fraction reaches 1 on the last row.
                     StepProgressBar(i / (fgResult.Rows.Count - 1))
                     Dim row = fgResult.Rows(i)
-                    Dim keyIdArt = row(ArtIdix)
-                    Dim r3 = sr.Where(Function(w) w.idMag = keyIdArt).ToList
+                    Dim keyIdArt = row(traceStep)
+                    Dim r3 = sr.Where(Function(w) w.id = keyIdArt).ToList
                     ' Rows with no match are skipped and keep whatever the warehouse cells held
                     ' before.
                     If r3.Count Then
@@ -120,7 +120,7 @@ Partial Public Class frmStatRechercheCopyToto
                         For Each mag In _entrepots.Keys
                             ' Warehouse columns start at 27, one per key, in the order of
                             ' _entrepots.Keys, so that order must match the grid layout.
-                            row(27 + ind) = r3.First(Function(x) x.idMag = mag).qtt
+                            row(27 + ind) = r3.Where(Function(x) x.idMag = mag).Sum(Function(x) x.qtt)
                             ind += 1
                         Next
                     End If

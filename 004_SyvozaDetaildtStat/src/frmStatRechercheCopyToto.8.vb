@@ -93,19 +93,35 @@ Partial Public Class frmStatRechercheCopyToto
     ''' back to False.
     ''' </summary>
     Public Enum ColMenu
-        Marge
+        Marge = 100
         PremierAchatVente
         DernierAchatVenteStock
         Stocks
         Criteres
-        Observation
+        ' Observation is also read as a column index (ZoomGrid): 3, its column; Reference, 4, too.
+        Observation = 3
         Reference
-        SemainesStock
+        SemainesStock = 107
         CA
         Remise
         StockDepots
         StockCommande
         CoulTaille
+        ' Column indexes of _myColList under the names frmStatRechercheCopyToto.7.vb uses. The menu
+        ' members above keep values apart from them, so no two names share a value.
+        idart = 0
+        EAN = 1
+        coul = 8
+        tail = 9
+        [long] = 10
+        MargeBrute = 16
+        RecalcPVTUnit = 17
+        PVTTotalCalc = 19
+        CAHT = 51
+        PATTotalCalc = 53
+        idModele = 54
+        idCateg = 55
+        idFourn = 56
     End Enum
 
     Private Enum GroupColsEnum

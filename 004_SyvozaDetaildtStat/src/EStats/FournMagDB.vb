@@ -23,6 +23,8 @@ Namespace EStats
 
 		Private _raison_sociale As String
 
+		Private _email As String
+
 		Private _Objectifs As EntitySet(Of Objectif)
 
 		Private _Caisses As EntitySet(Of Caisse)
@@ -72,6 +74,20 @@ Namespace EStats
 					Me.SendPropertyChanging
 					Me._raison_sociale = value
 					Me.SendPropertyChanged("raison_sociale")
+				End If
+			End Set
+		End Property
+
+		<Global.System.Data.Linq.Mapping.ColumnAttribute(Storage:="_email", DbType:="VarChar(100)")>  _
+		Public Property email() As String
+			Get
+				Return Me._email
+			End Get
+			Set
+				If (String.Equals(Me._email, value) = false) Then
+					Me.SendPropertyChanging
+					Me._email = value
+					Me.SendPropertyChanged("email")
 				End If
 			End Set
 		End Property
