@@ -84,7 +84,8 @@ Public Class frmClotureFiscale
     ''' <remarks></remarks>
     Protected Overrides Sub EnableActionButtons(enable As Boolean)
         MyBase.EnableActionButtons(enable)
-        btCloture.Enabled = enable
+        ' A period starting before ModuleClotureStartDate stays unclosable after a search too.
+        btCloture.Enabled = enable AndAlso (cTools.IsDevSyvozaMachine OrElse _startPeriode >= ClotureMgr.ModuleClotureStartDate)
     End Sub
 
     Private _startPeriode As Date

@@ -35,9 +35,15 @@ Public Class ucBaseElemSel
     End Sub
 
     Private Sub Placer()
-        lblChoix.Width = Math.Max(20, Width - 70 - btChoix.Width - 2)
+        lblChoix.Width = Math.Max(20, Width - lblChoix.Left - btChoix.Width - 2)
         btChoix.Location = New Point(Width - btChoix.Width, 0)
-        cbChoix.Width = Math.Max(20, Width - 70)
+        cbChoix.Width = Math.Max(20, Width - cbChoix.Left)
+    End Sub
+
+    ' Replace aussi après la mise à l'échelle de l'écran (police), qui agrandit les contrôles enfants.
+    Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
+        MyBase.OnLayout(e)
+        Placer()
     End Sub
 
     Public Property Title As String
