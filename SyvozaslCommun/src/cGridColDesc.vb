@@ -25,7 +25,7 @@ Public Class cGridColDesc
         GridColNumber = 2 : int2Type = 2 : NumType = 2 : typeQuantity = 2 : TypeInteger = 2
         ' Montant
         money = 3 : price = 3 : PriceType = 3 : S = 3 : col_Currency = 3 : colCurrency = 3
-        colMonetary = 3 : curType = 3 : eColE2 = 3 : gcMoney = 3 : gctDouble = 3 : GridColCurrency = 3
+        colMonetary = 3 : curType = 3 : eColE2 = 3 : gcMoney = 3 : GridColCurrency = 3
         numCol = 3 : typeCurrency = 3 : typeDbl = 3 : TypeDecimal2 = 3 : xTypeAmount = 3
         ' Nombre à deux décimales
         eColP2 = 4 : xTypeNumDec = 4 : TypeDecimal4 = 4
@@ -44,6 +44,8 @@ Public Class cGridColDesc
         image = 9 : imgType = 9
         ' Clé cachée
         keyType = 10 : HiddenNumeric = 10
+        ' Montant en Double (frmSaisieObj copie ces cellules dans un tableau de Double)
+        gctDouble = 11
     End Enum
 
     ''' <summary>Style de cellule.</summary>
@@ -90,6 +92,8 @@ Public Class cGridColDesc
                 SetType(GetType(Decimal), "#,##0.##", TextAlignEnum.RightCenter)
             Case gridColType.money, gridColType.eColP2
                 SetType(GetType(Decimal), "#,##0.00", TextAlignEnum.RightCenter)
+            Case gridColType.gctDouble
+                SetType(GetType(Double), "#,##0.00", TextAlignEnum.RightCenter)
             Case gridColType.percent
                 SetType(GetType(Double), "0.0 %", TextAlignEnum.RightCenter)
             Case gridColType.coef
