@@ -39,6 +39,8 @@ Partial Public Class frmStatRecherche
         Else
             fgResult(1, 16) = "Vente" 'Vente
             fgResult(1, 28) = "C.A. TTC"
+            ' The column menu decides again which of the columns shown above stay visible.
+            PrepareGrid2()
         End If
     End Sub
 

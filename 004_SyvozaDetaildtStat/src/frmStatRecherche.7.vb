@@ -522,9 +522,9 @@ Partial Public Class frmStatRecherche
         If _idVendeur <> -1 Then
             e.Filter.Add(New FilterCondition(DSRechStat, dvRechStat.TableViewName, "idVendeur = " & _idVendeur))
         End If
-        ' Client filtering is skipped for views whose name starts with "RechStatA"; -1 means
+        ' Client filtering is skipped for the purchase views (RechStatA*, RechStatMagA*); -1 means
         ' no seller or client filter.
-        If _idClient <> -1 AndAlso Not dvRechStat.TableViewName.StartsWith("RechStatA") Then
+        If _idClient <> -1 AndAlso Not dvRechStat.TableViewName.Replace("Mag", "").StartsWith("RechStatA") Then
             e.Filter.Add(New FilterCondition(DSRechStat, dvRechStat.TableViewName, "idClient = " & _idClient))
         End If
 
@@ -544,7 +544,8 @@ Partial Public Class frmStatRecherche
             e.Filter.Add(New C1.Data.FilterCondition(DSZoomStat, _currentZoomDv.TableViewName, "idMag in (select id from filterMag where uid=" & gDBConfigMgr.userId & ")"))
         End If
 
-        If _idVendeur <> -1 Then
+        ' The seller filter applies to the seller's sales view only, not to stock or purchases.
+        If _idVendeur <> -1 AndAlso _currentZoomDv Is dvZoomStatVVendeur Then
             e.Filter.Add(New FilterCondition(DSRechStat, _currentZoomDv.TableViewName, "idVendeur = " & _idVendeur))
         End If
 

@@ -453,9 +453,10 @@ Public Class ucCTLStat
 
             ' Each line group takes sb * step1 + 1 rows, which is one line node plus step1 blocks
             ' of a subtitle row and nbElemCTL(dataDet) detail rows, as inserted by FillCTLMGrid
-            ' and FillSubGrid. With 3 detail entries in tree mode sb = 4, so for a mixed type
-            ' (step1 = 3) each group adds 13 to rowOff.
-            rowOff = (sb * step1 + 1) * (lCol \ sb)
+            ' and FillSubGrid. lCol already counts sb rows per earlier group, so rowOff adds the
+            ' rest: with 3 detail entries in tree mode sb = 4, and for a mixed type (step1 = 3)
+            ' each group adds 9 to rowOff.
+            rowOff = (sb * (step1 - 1) + 1) * (lCol \ sb)
 
             ' In tree mode, an index that is a multiple of sb is never written.
             If sb = 1 Or (lCol Mod sb <> 0) Then

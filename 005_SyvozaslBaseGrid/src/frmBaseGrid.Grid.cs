@@ -185,6 +185,15 @@ public partial class frmBaseGrid
         _averageCols.Add(new[] { col, num, den });
     }
 
+    /// <summary>
+    /// Le taux col de la ligne de total vaut la somme (aggregate) de la colonne num divisée par celle
+    /// de la colonne qui la précède, dont les lignes la divisent (ventes / passages).
+    /// </summary>
+    protected void AddAverageCol(int col, int num, AggregateEnum aggregate)
+    {
+        AddAverageCol(col, num, num - 1);
+    }
+
     protected void CleanAverageCols()
     {
         _averageCols.Clear();

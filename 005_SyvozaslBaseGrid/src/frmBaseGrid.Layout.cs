@@ -183,6 +183,15 @@ public partial class frmBaseGrid
         {
             return;
         }
+        // Un héritier qui agrandit la grille sans replacer Fermer (ni Imprimer) : ils passent sous la grille, à droite.
+        if (btClose.Bounds.IntersectsWith(gbResult.Bounds))
+        {
+            btClose.Location = new Point(szDialog.ClientSize.Width - btClose.Width - 8, gbResult.Bottom + 4);
+            if (btPrint.Bounds.IntersectsWith(gbResult.Bounds) || btPrint.Bounds.IntersectsWith(btClose.Bounds))
+            {
+                btPrint.Location = new Point(btClose.Left - btPrint.Width - 6, btClose.Top);
+            }
+        }
         gbResult.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
         btPrint.Anchor = btClose.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
     }

@@ -47,11 +47,12 @@ public partial class frmBaseGrid
         AnchorWithoutSizer();
     }
 
-    /// <summary>Prépare le dialogue au chargement : la grille (PrepareGrid), son style, les boutons d'action.</summary>
+    /// <summary>Prépare le dialogue au chargement : le style de la grille, la grille (PrepareGrid), les boutons d'action.</summary>
     protected virtual void InitializeDialog()
     {
-        PrepareGrid();
+        // Le style d'abord : PrepareGrid ajuste les colonnes aux titres dans la police des en-têtes.
         SetVisualStyle();
+        PrepareGrid();
         HideProgressBar();
         SetStatusInfo("");
         EnableActionButtons(false);

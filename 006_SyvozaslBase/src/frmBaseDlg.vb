@@ -35,6 +35,11 @@ Public Class frmBaseDlg
     End Property
 #End Region
 
+    ''' <summary>Les touches passent d'abord par l'écran (raccourcis F2, F5, F8... de ses boutons).</summary>
+    Public Sub New()
+        KeyPreview = True
+    End Sub
+
     Public Sub SetIcon(ByVal img As Image)
         Using bmp As New Bitmap(img, 32, 32)
             Icon = Icon.FromHandle(bmp.GetHicon())

@@ -103,9 +103,25 @@ Public Class CGridPrinter
         Document.Body.Children.Add(element)
     End Sub
 
-    ''' <summary>Ajoute la grille telle qu'affichée (lignes et colonnes visibles).</summary>
+    ''' <summary>
+    ''' Ajoute la grille telle qu'affichée à cet instant (textes des lignes et colonnes visibles,
+    ''' en-têtes en gras) : la grille peut ensuite être vidée et remplie à nouveau pour la suite.
+    ''' </summary>
     Public Sub AddGrid(ByVal grid As C1FlexGrid, Optional ByVal position As PrintGridPosition = PrintGridPosition.pgpTop)
-        AddElement(New RenderC1Printable(grid))
+        Dim t As New RenderTable, r As Integer = 0
+        ApplyStyle(t.Style, PrintStyleEnum.Small)
+        For i As Integer = 0 To grid.Rows.Count - 1
+            If Not grid.Rows(i).IsVisible Then Continue For
+            Dim c As Integer = 0
+            For j As Integer = 0 To grid.Cols.Count - 1
+                If Not grid.Cols(j).Visible Then Continue For
+                t.Cells(r, c).Text = grid.GetDataDisplay(i, j)
+                c += 1
+            Next
+            If i < grid.Rows.Fixed Then t.Rows(r).Style.Font = New Font("Arial", 8.0F, FontStyle.Bold)
+            r += 1
+        Next
+        AddElement(t)
     End Sub
 
     ''' <summary>Vide le document.</summary>
@@ -156,8 +172,8 @@ End Class
 Public Class ucOrientation
     Inherits UserControl
 
-    Private ReadOnly rbPortrait As New RadioButton With {.Text = "Portrait", .AutoSize = True, .Location = New Point(0, 0), .Checked = True}
-    Private ReadOnly rbPaysage As New RadioButton With {.Text = "Paysage", .AutoSize = True, .Location = New Point(90, 0)}
+    Private ReadOnly rbPortrait As New RadioButton With {.Text = "Portrait", .Size = New Size(86, 22), .Location = New Point(0, 0), .Checked = True}
+    Private ReadOnly rbPaysage As New RadioButton With {.Text = "Paysage", .Size = New Size(86, 22), .Location = New Point(90, 0)}
 
     Public Sub New()
         Size = New Size(180, 22)

@@ -29,6 +29,16 @@ Public Class ucDateRange
         AddHandler dtpFin.ValueChanged, AddressOf DateChanged
     End Sub
 
+    ''' <summary>Les deux dates côte à côte si la largeur le permet, sinon l'une sous l'autre (124 x 60 des écrans).</summary>
+    Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+        MyBase.OnSizeChanged(e)
+        If Width >= 217 Then
+            lblTitle.Top = 2 : dtpDebut.Location = New Point(0, 18) : lblAu.Location = New Point(100, 22) : dtpFin.Location = New Point(122, 18)
+        Else
+            lblTitle.Top = 0 : dtpDebut.Location = New Point(22, 16) : lblAu.Location = New Point(0, 41) : dtpFin.Location = New Point(22, 38)
+        End If
+    End Sub
+
     Private Sub DateChanged(ByVal sender As Object, ByVal e As EventArgs)
         RaiseEvent ValueChanged(Me, e)
     End Sub

@@ -281,11 +281,14 @@ Public Class ucBaseProdFilter
         MyBase.OnLayout(e)
         Dim parLigne = If(ClientSize.Width >= 520, 2, 1)
         Dim larg = ClientSize.Width \ parLigne, i = 0
+        ' Lignes de 25 points, resserrées (21 au moins) quand la hauteur donnée ne les contient pas.
+        Dim nb = (champs.Where(Function(p) p(1) IsNot tbCodeB OrElse AllowBarCode).Count + parLigne - 1) \ parLigne
+        Dim pas = Math.Max(21, Math.Min(25, (ClientSize.Height - 2) \ Math.Max(1, nb)))
         For Each p In champs
             Dim vu = p(1) IsNot tbCodeB OrElse AllowBarCode
             p(0).Visible = vu : p(1).Visible = vu
             If Not vu Then Continue For
-            Dim x = (i Mod parLigne) * larg, y = (i \ parLigne) * 25 + 2
+            Dim x = (i Mod parLigne) * larg, y = (i \ parLigne) * pas + 2
             p(0).SetBounds(x + 2, y, 104, 21)
             p(1).SetBounds(x + 108, y, Math.Max(40, larg - 112), 21)
             i += 1

@@ -33,7 +33,7 @@ Public Class frmMessageBox
             Case MessageBoxIcon.Question : picIcon.Image = SystemIcons.Question.ToBitmap()
             Case MessageBoxIcon.Warning : picIcon.Image = SystemIcons.Warning.ToBitmap()
             Case MessageBoxIcon.Information : picIcon.Image = SystemIcons.Information.ToBitmap()
-            Case Else : lblText.Left = picIcon.Left
+            Case Else : lblText.Left = picIcon.Left : picIcon.Visible = False
         End Select
         ' Les boutons vont de droite à gauche : Annuler, Non, Oui.
         Dim defaut As Button

@@ -223,7 +223,7 @@ namespace C1.Data
                 catch (Exception ex) when (ex is EvaluateException || ex is SyntaxErrorException) { _dv.RowFilter = ""; }
             }
             _find = null;
-            if (reset) ListChanged?.Invoke(this, new ListChangedEventArgs(ListChangedType.Reset, -1));
+            if (reset) Notify(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         List<string> SortKeys() => _sort.Split(',').Select(k => k.Trim()).Where(k => k != "")
@@ -232,7 +232,16 @@ namespace C1.Data
         void OnInnerChanged(object s, ListChangedEventArgs e)
         {
             _find = null;
-            ListChanged?.Invoke(this, e);
+            Notify(e);
+        }
+
+        // True while the view tells its bound controls that its rows changed.
+        internal bool Notifying { get; private set; }
+
+        void Notify(ListChangedEventArgs e)
+        {
+            Notifying = true;
+            try { ListChanged?.Invoke(this, e); } finally { Notifying = false; }
         }
 
         public C1DataRow AddNew() => new C1DataRow(_dv.AddNew());

@@ -61,6 +61,8 @@ namespace C1.Win.C1List
             set
             {
                 if (_clearing) return;
+                // A change of the bound view's rows (a fill) gives no selection to a combo without one.
+                if (value >= 0 && base.SelectedIndex < 0 && DataSource is C1.Data.C1DataView v && v.Notifying) return;
                 if (value >= 0) { base.SelectedIndex = value; return; }
                 _clearing = true;
                 try { base.SelectedIndex = -1; } finally { _clearing = false; }
