@@ -97,7 +97,7 @@ Partial Public Class frmVentesEvolutionBase
 
                     ' Chiffre d'affaire
 
-                    Dim p_pv As KeyValuePair(Of Integer, CAResult) = end_PeriodeByMag.FirstOrDefault(Function(kv) kv.Value IsNot Nothing)
+                    Dim p_pv As KeyValuePair(Of Integer, CAResult) = end_PeriodeByMag.FirstOrDefault(Function(kv) kv.Key = CInt(row(0)))
 
                     '3427 ajout totalht
                     If p_pv.Value IsNot Nothing Then
@@ -130,7 +130,7 @@ Partial Public Class frmVentesEvolutionBase
 
                     If (ElemSelectorType = slBase.FilterTableType.FilterTableType_Magasin) Then
 
-                        Dim p_objOrMarg As KeyValuePair(Of Integer, Decimal) = end_objOrMargByMag.FirstOrDefault(Function(kv) kv.Value <> 0)
+                        Dim p_objOrMarg As KeyValuePair(Of Integer, Decimal) = end_objOrMargByMag.FirstOrDefault(Function(kv) kv.Key = CInt(row(0)))
                         If (p_objOrMarg.Value <> 0) Then
                             ' Objective cells step by two per period: 18/19, 20/21, 22/23.
                             row(18 + iPeriode * 2) = p_objOrMarg.Value

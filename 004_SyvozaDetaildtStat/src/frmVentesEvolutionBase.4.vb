@@ -82,7 +82,7 @@ Partial Public Class frmVentesEvolutionBase
                     With fgResult.Rows(i)
                         Dim Res As KeyValuePair(Of Integer, CAResult)
 
-                        Res = CAs.FirstOrDefault(Function(x) x.Value IsNot Nothing)
+                        Res = CAs.FirstOrDefault(Function(x) x.Key = CInt(.Item(0)))
                         If Res.Value IsNot Nothing Then
                             .Item(2 + p) = Res.Value.ca
                             .Item(37 + p) = Res.Value.nbp
@@ -112,7 +112,7 @@ Partial Public Class frmVentesEvolutionBase
                         End If
 
                         If Objs IsNot Nothing Then
-                            Dim Res2 = Objs.FirstOrDefault(Function(x) x.Value <> 0)
+                            Dim Res2 = Objs.FirstOrDefault(Function(x) x.Key = CInt(.Item(0)))
                             If Res2.Value <> 0 Then
                                 ' Targets use two columns per period (amount at 18+2p,
                                 ' achievement at 19+2p), unlike the other metrics, which use

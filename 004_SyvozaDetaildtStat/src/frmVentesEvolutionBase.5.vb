@@ -101,7 +101,7 @@ Partial Public Class frmVentesEvolutionBase
             ComputeEvolution(gridRow, 29, 27, 25)
             ComputeEvolution(gridRow, 30, 27, 26)
             ComputeEvolution(gridRow, 35, 33, 31)
-            ComputeEvolution(gridRow, 35, 33, 32)
+            ComputeEvolution(gridRow, 36, 33, 32)
 
         End If
     End Sub
