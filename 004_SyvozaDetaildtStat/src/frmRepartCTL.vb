@@ -72,16 +72,13 @@ Public Class frmRepartCTL
     Private modeConsult As ModeConsultStatEnum
 
     ''' <summary>
-    ''' Le modèle du filtre (ou celui de l'article du code barre) : son stock, ses achats sur la
-    ''' période d'achat et ses ventes sur la période de vente, dans les magasins sélectionnés,
-    ''' répartis par couleur, taille et longueur.
+    ''' Le modèle du filtre : son stock, ses achats sur la période d'achat et ses ventes sur la
+    ''' période de vente, dans les magasins sélectionnés, répartis par couleur, taille et longueur.
     ''' </summary>
     Private Sub btSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btSearch.Click
         Dim id As Integer = CInt(UcProdFilter1.idMod)
-        Dim idArt As Long = UcProdFilter1.IdArt
-        If idArt > 0 Then id = GetModFromArt(idArt)(0)
         If id = -1 Then
-            slTools.SyvozaMessage.Show("Choisissez un modèle, ou le code barre d'un article", Text)
+            slTools.SyvozaMessage.Show("Choisissez un modèle", Text)
             Return
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -108,20 +105,6 @@ Public Class frmRepartCTL
         SetTitle()
         Cursor.Current = Cursors.Default
     End Sub
-
-    ''' <summary>
-    ''' Modèle, couleur, taille et longueur d'un article (GetModFromArt) ; modèle -1 s'il n'existe pas.
-    ''' </summary>
-    Private Function GetModFromArt(ByVal idArt As Long) As Integer()
-        Using proc As New slConnect.cProcExec("GetModFromArt")
-            proc.AddParam("idArt", idArt)
-            For Each p In {"idMod", "idCoul", "idTail", "idLong"}
-                proc.AddParam(p, 0, ParameterDirection.Output)
-            Next
-            proc.Exec()
-            Return {"idMod", "idCoul", "idTail", "idLong"}.Select(Function(p) proc.IntParamValue(p)).ToArray()
-        End Using
-    End Function
 
     Private Sub DSRepart_BeforeFill(ByVal sender As Object, ByVal e As C1.Data.FillEventArgs) Handles DSRepart.BeforeFill
         Dim viewName As String
@@ -236,21 +219,6 @@ Public Class frmRepartCTL
 
     Private Sub ucCTLStat1_CleanSelectionInfo(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucCTLStat1.CleanSelectionInfo
         UcDetStatArt1.CleanInfo()
-    End Sub
-
-    ''' <summary>
-    ''' Double clic sur un article : ses statistiques (frmStatConsult) sur les mêmes périodes et
-    ''' magasins.
-    ''' </summary>
-    Private Sub ucCTLStat1_ZoomArticle(ByVal idArt As Long) Handles ucCTLStat1.ZoomArticle
-        If idArt < 0 Then Return
-        Dim ids() As Integer = GetModFromArt(idArt)
-        If ids(0) = -1 Then Return
-        Using dlg As New frmStatConsult
-            dlg.SetModelData(ids(0), idArt, ids(1), ids(2), ids(3))
-            dlg.SetDateInfo(ucDateASel, ucDateVSel)
-            dlg.ShowDialog(typeStat, False)
-        End Using
     End Sub
 
 #End Region

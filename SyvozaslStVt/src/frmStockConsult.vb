@@ -5,6 +5,7 @@ Namespace Global.Syvoza.slStock
     ''' <summary>
     ''' Stock d'un modèle, ou de ses articles d'une couleur, taille, longueur (SetModelData), dans
     ''' chaque magasin : ceux du poste (ShowDialog(True)) ou ceux de la sélection de l'utilisateur.
+    ''' OK rend DialogResult.OK : l'appelant relit alors ses données (frmStockStatV relance sa recherche).
     ''' </summary>
     Public Class frmStockConsult
         Inherits Form
@@ -12,6 +13,7 @@ Namespace Global.Syvoza.slStock
         Private ReadOnly lblModele As New Label With {.UseMnemonic = False, .Dock = DockStyle.Top, .Height = 26, .TextAlign = ContentAlignment.MiddleLeft}
         Private ReadOnly fgStock As New C1FlexGrid With {.Dock = DockStyle.Fill, .AllowEditing = False}
         Private ReadOnly btFermer As New Button With {.Text = "Fermer", .DialogResult = DialogResult.Cancel, .Size = New Size(90, 26)}
+        Private ReadOnly btOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Size = New Size(90, 26)}
         Private idMod, idCoul, idTail, idLong As Integer
         Private idArt As Long
 
@@ -23,11 +25,15 @@ Namespace Global.Syvoza.slStock
             Dim bas As New Panel With {.Dock = DockStyle.Bottom, .Height = 36}
             btFermer.Anchor = AnchorStyles.Right Or AnchorStyles.Top
             btFermer.Location = New Point(bas.Width - btFermer.Width - 8, 5)
+            btOK.Anchor = btFermer.Anchor
+            btOK.Location = New Point(btFermer.Left - btOK.Width - 6, 5)
             bas.Controls.Add(btFermer)
+            bas.Controls.Add(btOK)
             Controls.Add(fgStock)
             Controls.Add(bas)
             Controls.Add(lblModele)
             CancelButton = btFermer
+            AcceptButton = btOK
         End Sub
 
         ''' <summary>-1 : toutes les couleurs, tailles, longueurs ; idArt > 0 : cet article seul.</summary>
