@@ -35,6 +35,7 @@ Partial Public Class frmStatRechercheCopyToto
                 .Cols("Modèle").Move(2)
                 .Cols("Observation").Move(3)
                 .Cols("Référence").Move(4)
+                .Cols("Sous catégorie").Move(5)
 
                 isTreeMode = False
 
@@ -47,14 +48,16 @@ Partial Public Class frmStatRechercheCopyToto
                 .Sort(SortFlags.Ascending, crTogroup)
             Else
                 ' Guarded by isTreeMode so the identity columns are moved only once when leaving
-                ' the flat layout. Each Move(7) takes the current first column, so after five
-                ' moves they keep their order at indexes 3 to 7.
+                ' the flat layout. Each Move(7) takes the current first column, so after six
+                ' moves they keep their order at indexes 2 to 7, and Catégorie and Fournisseur,
+                ' the grouping columns, are at 0 and 1.
                 If Not isTreeMode Then
                     .Cols("Numéro").Move(7)
                     .Cols("Code EAN").Move(7)
                     .Cols("Modèle").Move(7)
                     .Cols("Observation").Move(7)
                     .Cols("Référence").Move(7)
+                    .Cols("Sous catégorie").Move(7)
                 End If
 
                 ' The grouping column is placed before the other one so the first outline level

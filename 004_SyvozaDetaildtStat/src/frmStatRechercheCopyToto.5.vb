@@ -157,6 +157,8 @@ Partial Public Class frmStatRechercheCopyToto
               ' chosen above. It is matched against column nbrSemStock (0 or 54), which holds the
               ' same kind of id.
               Dim thisRS = StockList.FirstOrDefault(Function(ss) ss.id = fgResult(i, nbrSemStock))
+              ' An article without a stock row in the selected stores keeps its stock cells empty.
+              If thisRS Is Nothing Then Continue For
               .Item(25) = thisRS.qtt
               .Item(45) = thisRS.pat
               ' With zero stock, pvt / qtt would divide by zero, so the plain average sale price

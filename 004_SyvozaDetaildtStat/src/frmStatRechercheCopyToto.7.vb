@@ -65,10 +65,10 @@ Partial Public Class frmStatRechercheCopyToto
         ' Order preparation needs one store and per-article rows (no cumulation), on top of the
         ' button being offered at all.
         Me.btPrepareCommande.Enabled = btPrepareCommande.Visible And enable And gMagSelector.SelectedElemCount = 1 And chkNoCumul.Checked
-        ' Both buttons are hidden whenever actions are toggled; PostProcessSearch shows
-        ' btDisposDepot again when its conditions hold.
+        ' Both buttons are hidden whenever actions are toggled; btDisposDepot keeps, when actions are
+        ' enabled at the end of a search, what PostProcessSearch (run just before) gave it.
         Me.btValidCommande.Visible = False
-        Me.btDisposDepot.Visible = False
+        If Not enable Then Me.btDisposDepot.Visible = False
     End Sub
 
     Private Sub PostFilter()

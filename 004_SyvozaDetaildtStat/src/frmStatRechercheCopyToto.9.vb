@@ -1,6 +1,7 @@
 Imports System.Text
 Imports C1.Win.C1FlexGrid
 Imports Syvoza.slCommun
+Imports Syvoza.slConnect
 Imports Syvoza.slStVt
 Imports Syvoza.slTools
 Imports Syvoza.Detail.dtStat.EStats
@@ -70,6 +71,20 @@ Partial Public Class frmStatRechercheCopyToto
 
     Private Sub frmS_CancelPressed(ByVal sender As Object, ByVal e As System.EventArgs) Handles frmS.CancelPressed
         _SearchCancel = True
+    End Sub
+
+    ''' <summary>
+    ''' Comparatifs : une ligne que la seconde statistique n'a pas trouvée garde le montant que la
+    ''' première a écrit dans la colonne de l'autre (19 C.A. TTC, 47 Achats HT) ; il est effacé.
+    ''' </summary>
+    Protected Overrides Sub PostFillGrid()
+        If _typeStat = TypeStatEnum.AchatVente OrElse _typeStat = TypeStatEnum.VenteAchat Then
+            For i As Integer = fixedRows To fgResult.Rows.Count - 1
+                If fgResult(i, 24) Is Nothing Then fgResult(i, 19) = Nothing
+                If fgResult(i, 22) Is Nothing Then fgResult(i, 47) = Nothing
+            Next
+        End If
+        MyBase.PostFillGrid()
     End Sub
 
 #Region "Stock en commande"
@@ -189,7 +204,7 @@ Partial Public Class frmStatRechercheCopyToto
 #Region "Commande"
     ''' <summary>
     ''' Prépare la commande du magasin sélectionné : options de frmTotoPrepareCommande, puis pour
-    ''' chaque article dont le stock ne dépasse pas le seuil, la quantité vendue arrondie au colisage
+    ''' chaque article dont le stock est inférieur au seuil, la quantité vendue arrondie au colisage
     ''' (bornée au stock du dépôt pour un bon interne) dans la colonne Commande, modifiable.
     ''' </summary>
     Private Sub PreparationCommande()
@@ -221,7 +236,7 @@ Partial Public Class frmStatRechercheCopyToto
             Dim r As Row = fgResult.Rows(i)
             If r.IsNode OrElse Not r.Visible Then Continue For
             Dim qtt As Decimal = 0
-            If CDec(r(25)) <= _optPrepareCommande.SeuilStock AndAlso CDec(r(24)) > 0 Then
+            If CDec(r(25)) < _optPrepareCommande.SeuilStock AndAlso CDec(r(24)) > 0 Then
                 Dim colis As Decimal = If(CDec(r(57)) > 0, CDec(r(57)), 1D)
                 qtt = Math.Ceiling(CDec(r(24)) / colis) * colis
                 If _optPrepareCommande.ColonneDepotCommande >= 0 Then
@@ -235,12 +250,16 @@ Partial Public Class frmStatRechercheCopyToto
         For c As Integer = 37 To 40
             fgResult.Cols(c).Visible = _viewsWithDerniereCommande.Contains(_currentDv.TableViewName)
         Next
+        ComputeTotal()
+        SetStatusInfo("Commande préparée : quantités modifiables dans la colonne Commande")
         btValidCommande.Visible = True
     End Sub
 
     ''' <summary>
-    ''' Enregistre la commande préparée : une Commande du magasin sélectionné au fournisseur des
-    ''' articles ou au dépôt choisi, une LigneCom par quantité Commande positive ; puis les mails.
+    ''' Valide la commande préparée : une Commande du magasin sélectionné au fournisseur des articles
+    ''' ou au dépôt choisi (son BL à préparer : le reste à livrer, que ses disponibilités déduisent),
+    ''' une LigneCom par quantité Commande positive ; puis valide les BR du magasin de ce fournisseur
+    ''' jusqu'à la date des statistiques (ValideBRMagasin) et envoie les mails.
     ''' </summary>
     Private Sub ValidationCommande()
         Dim cArt As Integer = fgResult.Cols("Numéro").Index
@@ -278,26 +297,38 @@ Partial Public Class frmStatRechercheCopyToto
             dc.Commandes.InsertOnSubmit(com)
             dc.SubmitChanges()
         End Using
+        Dim nbBR As Integer
+        Using pe As New cProcExec("ValideBRMagasin")
+            pe.AddParam("idMag", com.idMag)
+            pe.AddParam("idFourn", com.idFourn)
+            pe.AddParam("dateFin", ucDateVSel.EndDate)
+            pe.AddParam("idCom", com.id)
+            pe.Exec()
+            nbBR = pe.ReturnValue
+        End Using
         btValidCommande.Visible = False
         If _optPrepareCommande.SendMailFourn OrElse _optPrepareCommande.SendMailMag Then EnvoiMailCommande(com, corps.ToString)
-        SyvozaMessage.Show("Commande n° " & com.id & " enregistrée : " & qtts.Count & " article(s)", "Validation de commande")
+        SyvozaMessage.Show("Commande n° " & com.id & " enregistrée : " & qtts.Count & " article(s)", nbBR & " ligne(s) de commande reçue(s)", "Validation de commande")
     End Sub
 
     ''' <summary>
     ''' Envoie la commande au fournisseur (ou dépôt) et au magasin demandés, à l'adresse de leur
-    ''' fiche, par le serveur SMTP que la configuration du programme donne (system.net/mailSettings).
+    ''' fiche, de la part du magasin, par le serveur SMTP de l'option ServeurSMTP de dbo.globalOpt
+    ''' (hôte ou hôte:port, commun aux postes).
     ''' </summary>
     Private Sub EnvoiMailCommande(ByVal com As Commande, ByVal corps As String)
         Dim dests As New List(Of Integer)
         If _optPrepareCommande.SendMailFourn Then dests.Add(com.idFourn)
         If _optPrepareCommande.SendMailMag Then dests.Add(com.idMag)
         Try
-            Using dc As New dcStatsDataContext(gDBConfigMgr.cxString), smtp As New Net.Mail.SmtpClient
+            Using dc As New dcStatsDataContext(gDBConfigMgr.cxString)
+                Dim serveur = (dc.ExecuteQuery(Of String)("SELECT valeur FROM dbo.globalOpt WHERE cle = {0}", "ServeurSMTP").FirstOrDefault & ":25").Split(":"c)
+                Dim expediteur = (From f In dc.FournMags Where f.id = com.idMag Select f.email).Single
                 Dim fiches = (From f In dc.FournMags Where dests.Contains(f.id) Select f.raison_sociale, f.email).ToList
+                Dim smtp As New Net.Mail.SmtpClient(serveur(0), CInt(serveur(1)))
                 For Each f In fiches
                     If String.IsNullOrEmpty(f.email) Then Throw New InvalidOperationException("pas d'adresse mail pour " & f.raison_sociale)
-                    Using msg As New Net.Mail.MailMessage
-                        msg.To.Add(f.email)
+                    Using msg As New Net.Mail.MailMessage(expediteur, f.email)
                         msg.Subject = "Commande n° " & com.id & " du " & com.dateCom.ToShortDateString
                         msg.Body = "EAN ; Modèle ; Couleur ; Taille ; Quantité" & vbCrLf & corps
                         smtp.Send(msg)
@@ -327,14 +358,17 @@ Partial Public Class frmStatRechercheCopyToto
         Dim sFileName As String = cTools.GetSaveFileName("Fichier csv (*.csv)|*.csv", "Nom du fichier d'export")
         If sFileName Is Nothing Then Exit Sub
         Dim achat As Boolean = (_typeStat = TypeStatEnum.Achats)
-        ' Colonnes exportées, prises par leur nom : le regroupement déplace les premières.
+        ' Colonnes exportées, prises par leur nom (le regroupement déplace les premières), sous les
+        ' titres de l'export de frmStatRecherche.
         Dim noms As New List(Of String) From {"Numéro", "Code EAN", "Fournisseur", "Modèle", "Catégorie", "Sous catégorie", "Couleur", "Taille", "Observation", "Critères", "Stock"}
-        If Not ColList(7).Visible Then noms.Remove("Fournisseur")
+        Dim titres As New List(Of String) From {"Code Syvoza", "EAN", "Fournisseur", "Modèle", "Categ", "Sous categ", "Couleur", "Taille", "Observation", "Critère", "Stocks"}
+        If Not ColList(7).Visible Then noms.Remove("Fournisseur") : titres.Remove("Fournisseur")
         Dim cols = noms.Select(Function(n) fgResult.Cols(n).Index).Concat(If(achat, {12, 47, 22}, {14, 19, 24})).ToList
+        Dim cObs As Integer = fgResult.Cols("Observation").Index
 
         Dim sOut As New StringBuilder
         Dim cs As New cStringSeparator(";")
-        For Each t In noms.Select(Function(n) If(n = "Numéro", "Code Syvoza", n))
+        For Each t In titres
             cs.AddElement(t)
         Next
         For Each t In If(achat, {"P.A.M.", "P.A.T.", "Qtt A."}, {"P.V.M.", "P.V.T.", "Qtt V."})
@@ -382,7 +416,7 @@ Partial Public Class frmStatRechercheCopyToto
                     Dim idArt As Long = CLng(fgResult(i, cArt))
                     Dim sSep As New cStringSeparator(";")
                     For Each c In cols
-                        sSep.AddElement(If(fgResult(i, c), ""))
+                        sSep.AddElement(If(c = cObs, """" & CStr(fgResult(i, c)) & """", If(fgResult(i, c), "")))
                     Next
                     For Each idMag In oIdList
                         Dim res = oResults.FirstOrDefault(Function(x) x.idArt = idArt AndAlso x.idMag = idMag)
