@@ -217,6 +217,27 @@ Public Class frmRepartCTL
         UcDetStatArt1.CleanData()
     End Sub
 
+    ''' <summary>
+    ''' Double-clic sur un article : ses statistiques dans frmStatConsult (son modèle, sa couleur,
+    ''' sa taille et sa longueur), sur les périodes d'achat et de vente de l'écran.
+    ''' </summary>
+    Private Sub ucCTLStat1_ZoomArticle(ByVal idArt As Long) Handles ucCTLStat1.ZoomArticle
+        If idArt < 0 Then Return
+        Using proc As New slConnect.cProcExec("GetModFromArt")
+            proc.AddParam("idArt", CType(idArt, Object))
+            For Each nom As String In New String() {"idMod", "idCoul", "idTail", "idLong"}
+                proc.AddParam(nom, CType(0, Object), ParameterDirection.Output)
+            Next
+            proc.Exec()
+            If proc.IntParamValue("idMod") = -1 Then Throw New slTools.cTools.SyvozaException("Article non trouvé dans la base !")
+            Using dlg As New frmStatConsult
+                dlg.SetModelData(proc.IntParamValue("idMod"), idArt, proc.IntParamValue("idCoul"), proc.IntParamValue("idTail"), proc.IntParamValue("idLong"))
+                dlg.SetDateInfo(ucDateASel, ucDateVSel)
+                dlg.ShowDialog(typeStat, True)
+            End Using
+        End Using
+    End Sub
+
     Private Sub ucCTLStat1_CleanSelectionInfo(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucCTLStat1.CleanSelectionInfo
         UcDetStatArt1.CleanInfo()
     End Sub

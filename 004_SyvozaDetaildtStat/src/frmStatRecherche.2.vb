@@ -316,6 +316,9 @@ Partial Public Class frmStatRecherche
         MyBase.clearGridOnFill = True
         _catlist.Clear()
         _fournList.Clear()
+        ' Les ventes diverses (modèle 0) de la recherche précédente ne comptent plus.
+        _pvtDivers = 0
+        _patDivers = 0
         ' The never-sold views are per article, so per-article mode is forced to match them.
         If chkArticlesNonVendus.Checked Then
             chkNoCumul.Checked = True

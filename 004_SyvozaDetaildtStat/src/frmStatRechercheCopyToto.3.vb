@@ -245,6 +245,9 @@ Partial Public Class frmStatRechercheCopyToto
         clearGridOnFill = True
         _catlist.Clear()
         _fournList.Clear()
+        ' Les ventes diverses (modèle 0) de la recherche précédente ne comptent plus.
+        _pvtDivers = 0
+        _patDivers = 0
         ' Unsold article views exist only in the non-cumulative branch, so that option forces it.
         If chkArticlesNonVendus.Checked Then
             chkNoCumul.Checked = True

@@ -47,15 +47,19 @@ public partial class frmBaseGrid
         AnchorWithoutSizer();
     }
 
-    /// <summary>Prépare le dialogue au chargement : le style de la grille, la grille (PrepareGrid), les boutons d'action.</summary>
+    /// <summary>Prépare le dialogue au chargement : le style de la grille, la grille (PrepareGrid), les boutons d'action (coupés sans recherche).</summary>
     protected virtual void InitializeDialog()
     {
         // Le style d'abord : PrepareGrid ajuste les colonnes aux titres dans la police des en-têtes.
         SetVisualStyle();
         PrepareGrid();
         HideProgressBar();
-        SetStatusInfo("");
-        EnableActionButtons(false);
+        // Une fenêtre qui a cherché dans PrepareGrid (les zooms) garde ses boutons et sa barre d'état.
+        if (_searchStart == default)
+        {
+            SetStatusInfo("");
+            EnableActionButtons(false);
+        }
     }
 
     /// <summary>Fin du chargement, options relues : PostInitializeDialog.</summary>

@@ -32,9 +32,10 @@ Public Class cGridColDesc
         ' Pourcentage (valeur stockée en fraction : 0,25 pour 25 %)
         percent = 5 : P = 5 : col_Percent1 = 5 : colPercent = 5 : eColPerc = 5 : gcPercent = 5
         GridColPercent = 5 : floatCol = 5 : pctType = 5 : typePercent = 5 : xTypePct = 5
-        xTypePctStars = 5 : TypeDecimal3 = 5
-        ' Coefficient (ex. prix de vente / prix d'achat)
+        TypeDecimal3 = 5
+        ' Coefficient (ex. prix de vente / prix d'achat ; xTypePctStars : taux de marge, pièces par vente)
         coef = 6 : coeffType = 6 : Coution = 6 : Pourcent = 6 : PercentType = 6 : typeRatio = 6
+        xTypePctStars = 6
         ' Date
         typeDate = 7 :  colDate = 7 : D = 7 : DateType = 7 : datType = 7 : ngDate = 7
         ' Case à cocher (booléen)

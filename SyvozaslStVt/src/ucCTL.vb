@@ -268,7 +268,9 @@ Public Class ucCTL
     Protected Sub RefreshControlLayout(ByVal col As CTLDataType, ByVal ligne As CTLDataType, ByVal bloc As CTLDataType, ByVal det As CTLDataType)
         dataCol = col : dataLigne = ligne : dataBloc = bloc : dataDet = det
         nbElemCTL(CTLDataType.CTL_ARTICLE) = Math.Max(1, slTail.Count)
-        Dim lignes = nbElemCTL(ligne) * If(isTree, nbElemCTL(det) + 1, 1)
+        ' Au moins une ligne (vide dans la grille, FillCTLMGrid) : sans couleur (ventes diverses),
+        ' ucCTLStat lit la ligne 0 des articles.
+        Dim lignes = Math.Max(1, nbElemCTL(ligne) * If(isTree, nbElemCTL(det) + 1, 1))
         gridData = New gridElem(NbBlocs() - 1, lignes - 1, nbElemCTL(col) - 1) {}
         If _listIndex >= NbBlocs() Then _listIndex = 0
         Dim plusieurs = dataBloc = CTLDataType.CTL_LONG AndAlso slLong.Count > 1
@@ -311,6 +313,7 @@ Public Class ucCTL
                 fgDetail.Rows.Add()(0) = GetLabel(dataLigne, l)
             End If
         Next
+        If nbElemCTL(dataLigne) = 0 Then fgDetail.Rows.Add()
         SetColFormat()
         AppliqueArbre()
     End Sub

@@ -280,6 +280,32 @@ Public Class ChiffreAffairesTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Le zoom d'un magasin cherche en s'ouvrant : son export, sa barre d'état et son graphe (F6) sont
+    ''' ceux d'une recherche faite.
+    ''' </summary>
+    <Fact>
+    Public Sub CAEvolution_ZoomMagasin_ActionsDuResultat()
+        StatJour(magA, New Date(2023, 3, 6), 300, 250, 0, 1, 1, 0)
+        Using frm As New frmCAEvolution
+            Jouer(Function() frm.ShowDialog(),
+                  Sub(f)
+                      Ctl(Of RadioButton)(f, "rbAnnee").Checked = True
+                      Ctl(Of DateTimePicker)(f, "dtpAnnee").Value = New Date(2023, 1, 1)
+                      Clic(f, "btSearch")
+                      Zoom(f, Ligne(Grille(f), 0, magA))
+                  End Sub,
+                  Sub(f)
+                      Dim items = Ctl(Of StatusStrip)(f, "C1StatusBar1").Items.Cast(Of ToolStripItem)()
+                      Dim menu = items.OfType(Of ToolStripDropDownItem)().SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripItem)())
+                      Assert.True(menu.Single(Function(i) i.Text = "Exporter la grille...").Enabled)
+                      Assert.Contains(items, Function(i) i.Text.Contains("ligne(s)"))
+                      GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.F6)})
+                  End Sub,
+                  Sub(f) Assert.IsType(Of frmGraph)(f))
+        End Using
+    End Sub
+
     ''' <summary>Trois périodes choisies : le zoom d'un magasin montre, jour par jour, les trois périodes côte à côte.</summary>
     <Fact>
     Public Sub CAEvolution_TroisPeriodes_ZoomJours()

@@ -151,6 +151,23 @@ Public Class ChiffreAffairesVentesTests
         End Using
     End Sub
 
+    ''' <summary>Taux de marge (ventes / achats) et pièces par vente se montrent en coefficients.</summary>
+    <Fact>
+    Public Sub VentesEvolutionMag_TauxMargeEtPiecesParVente_EnCoefficients()
+        StatJour(magA, New Date(2023, 3, 6), 1500, 1200, 600, 15, 9, 60)
+        Using frm As New frmVentesEvolutionMag
+            Jouer(Function() frm.ShowDialog(),
+                  Sub(f)
+                      Ctl(Of CheckBox)(f, "chkOnlyTwoPeriods").Checked = False
+                      Ctl(Of RadioButton)(f, "rbAnnee").Checked = True
+                      Ctl(Of DateTimePicker)(f, "dtpAnnee").Value = New Date(2023, 1, 1)
+                      Clic(f, "btSearch")
+                      Dim g = Grille(f), a = Ligne(g, 0, magA)
+                      Assert.Equal({"2,50", "1,67"}, {g.GetDataDisplay(a, 16), g.GetDataDisplay(a, 51)})
+                  End Sub)
+        End Using
+    End Sub
+
     ''' <summary>Evolution détaillée par client sur deux périodes choisies (statClient), ventes hors période exclues.</summary>
     <Fact>
     Public Sub VentesEvolutionClient_DeuxPeriodes()

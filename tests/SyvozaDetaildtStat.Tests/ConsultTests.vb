@@ -354,6 +354,24 @@ Public Class ConsultTests
         End Sub)
     End Sub
 
+    ''' <summary>Double-click on an article cell: its statistics over the screen's periods.</summary>
+    <Fact>
+    Public Sub Repartition_DoubleClicSurUnArticle_SaConsultation()
+        Dim j = NewJeu()
+        Dim titre As String = Nothing, g As String() = Nothing
+        Quand(Of frmStatConsult)(Sub(a)
+            titre = a.Text : g = Grille(a)
+            a.Close()
+        End Sub)
+        Repart(Sub(f)
+            Repartir(f, j.botte)
+            Clic(f, 3, 3, True)
+        End Sub)
+        Assert.Equal("Statistiques Achat/Vente - Détail article - Quantités achetées", titre)
+        ' Rouge bought in January, one column per size.
+        Assert.Equal({"Magasin/Article|Total|38|40", "Total|14|10|4", "Mag N|14|10|4"}, g.Where(Function(l) Not l.EndsWith("|||")))
+    End Sub
+
     <Fact>
     Public Sub Repartition_SansModeleRefuseeEtMagasinsChoisis()
         Dim j = NewJeu()

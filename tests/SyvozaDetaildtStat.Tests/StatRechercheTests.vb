@@ -484,8 +484,8 @@ Public Class StatRechercheTests
             Menu(f, "Export détail magasins")
         End Sub)
         Dim l = File.ReadAllLines(fichier)
-        ' The file is written in the system's code page: accents may be lost here.
-        Assert.Matches("^Code Syvoza;EAN;Fournisseur;Mod.le;Categ;Sous categ;Couleur;Taille;Observation;Crit.re;Stocks;P.V.M.;P.V.T.;Qtt V.;MN;MS;R.f.rence$", l(0))
+        ' Written in the system's code page, UTF-8 in the fr_FR.UTF-8 locale.
+        Assert.Equal("Code Syvoza;EAN;Fournisseur;Modèle;Categ;Sous categ;Couleur;Taille;Observation;Critère;Stocks;P.V.M.;P.V.T.;Qtt V.;MN;MS;Référence", l(0))
         Assert.Equal(4, l.Length)
         ' Botte rouge 38: 6 in stock, 3 sold at 90 in Mag N, none in Mag S.
         Assert.StartsWith(j.aR38 & ";;Fourn A", l(1))
@@ -512,6 +512,46 @@ Public Class StatRechercheTests
         End Sub)
         Assert.Equal("Statistiques Vente - Détail modèle - Quantités vendues", titre)
         Assert.Equal({"6", "38", "6"}, cellules)
+    End Sub
+
+    ''' <summary>A miscellaneous sale (model 0, article 0) in Mag N: 1 at 25, bought at 10.</summary>
+    Private Shared Sub VenteDiverse(j As Jeu)
+        Exec("INSERT INTO dbo.StatVente (idMag, idArt, idMod, date, heure, quantite, prixAchat, prixVente, remise) VALUES (@p0, 0, 0, '2024-02-05', '1100', 1, 10, 25, 0)", j.m1)
+    End Sub
+
+    ''' <summary>The Divers row has no colour grid: the detailed print goes past it, its zoom opens empty.</summary>
+    <Fact>
+    Public Sub VentesDiverses_ImpressionDetailleeEtZoom()
+        Dim j = NewJeu()
+        VenteDiverse(j)
+        Dim doc = Apercu(), titre As String = Nothing
+        Repondre(Of frmPrintStatDetOpt)(Sub(o) C(Of Button)(o, "btOK").PerformClick())
+        Repondre(Of frmStatConsult)(Sub(sc)
+            titre = sc.Text
+            sc.Close()
+        End Sub)
+        Ecran(TypeStatEnum.Ventes, Sub(f)
+            Dim g = Cherche(f)
+            C(Of Button)(f, "btPrintDetail").PerformClick()
+            Dim r = Ligne(g, "Modèle=Divers").Index
+            g.Select(r, 0)
+            GetType(frmBaseGrid).GetMethod("DoubleClickGrid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {r, 0})
+        End Sub)
+        Assert.Contains("Modèle : Botte (REF-Botte)", doc)
+        Assert.Equal("Statistiques Vente - Détail modèle - Quantités vendues", titre)
+    End Sub
+
+    ''' <summary>The total's margin leaves out the miscellaneous sales of its own search only.</summary>
+    <Fact>
+    Public Sub MargeDuTotal_SansLesVentesDiversesDUneRechercheAnterieure()
+        Dim j = NewJeu()
+        VenteDiverse(j)
+        Ecran(TypeStatEnum.Ventes, Sub(f)
+            ' (665 - 25) / (280 - 10), then Sandale alone: 70 / 30.
+            Assert.Equal(2.37D, V(Cherche(f).Rows(2), 30))
+            C(Of ucBaseProdFilter)(f, "UcProdFilter1").idFourn = j.f2
+            Assert.Equal(2.33D, V(Cherche(f).Rows(2), 30))
+        End Sub)
     End Sub
 
     <Fact>
