@@ -88,8 +88,8 @@ Public Class frmSMSModelEdit
 
         nbrChar = newString.Length
         lblNbrCars.Text = nbrChar.ToString
-        ' Integer division plus one: 0 to 159 characters give 1 SMS, 160 give 2.
-        lblNbrSMS.Text = String.Format("({0} SMS)", nbrChar \ SMS_MAX_CHARS + 1)
+        ' Integer division plus one: 0 to 160 characters give 1 SMS, 161 give 2.
+        lblNbrSMS.Text = String.Format("({0} SMS)", (nbrChar - 1) \ SMS_MAX_CHARS + 1)
 
     End Sub
 
