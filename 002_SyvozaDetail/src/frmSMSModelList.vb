@@ -158,6 +158,7 @@ Public Class frmSMSModelList
 
     Private Sub chkDisplayInactive_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkDisplayInactive.CheckedChanged
         FilterModelList()
+        RefreshBt()
 
     End Sub
 
