@@ -25,9 +25,9 @@ Public Class frmBonMairie
     End Sub
 
     Private Sub ValidateForm()
-        ' Only direct children of the form are scanned, so tbMontant and tbNumBon are checked
-        ' here; tbNomClient and tbTelClient sit inside GroupBox2 and are not reached.
-        For Each ctl As Control In Controls
+        ' Direct children of the form and of GroupBox2 are scanned, so tbMontant, tbNumBon,
+        ' tbNomClient and tbTelClient are all checked here.
+        For Each ctl As Control In Controls.Cast(Of Control)().Concat(GroupBox2.Controls.Cast(Of Control)())
             If ctl.Name.StartsWith("tb") Then
                 If ctl.Text.Trim.Length = 0 Then
                     SyvozaMessage.Show("Tous les champs sont obligatoires", "Erreur de saisie")

@@ -72,17 +72,20 @@ Public Class BonMairieTests
         Assert.Equal({"Tous les champs sont obligatoires", "Cette établissement existe déjà. Vous pouvez le sélectionner dans la liste"}, Messages)
         Assert.Equal(nb, Exec("SELECT COUNT(*) FROM dbo.FournMag"))
 
-        ' Bon sans numéro, puis sans mairie choisie : rien n'est enregistré.
+        ' Bon sans numéro, puis sans nom ni téléphone du client, puis sans mairie choisie : rien n'est enregistré.
         Quand(Of frmBonMairie)(Sub(f)
                                    Ctl(Of C1.Win.C1Input.C1TextBox)(f, "tbMontant").Value = 10D
                                    Clic(f, "btOK")
                                    Saisir(f, "tbNumBon", num)
+                                   Ctl(Of ComboBox)(f, "cbMairie").SelectedIndex = 0
+                                   Clic(f, "btOK")
+                                   Saisir(f, "tbNomClient", "Dupont", "tbTelClient", "0601")
                                    Ctl(Of ComboBox)(f, "cbMairie").SelectedIndex = -1
                                    Clic(f, "btOK")
                                    Assert.Equal(DialogResult.None, f.DialogResult)
                                End Sub)
         Menu("mnuBonMairie")
-        Assert.Equal({"Tous les champs sont obligatoires", "Tous les champs sont obligatoires"}, Messages)
+        Assert.Equal(Enumerable.Repeat("Tous les champs sont obligatoires", 3), Messages)
         Assert.Null(Exec("SELECT id FROM dbo.AvAc WHERE client = @p0", num))
     End Sub
 
