@@ -21,7 +21,7 @@ Public Class frmMairie
     ''' </summary>
     Private Sub ValidateForm()
         Dim controls As New List(Of Control) _
-        (New Control() {Me.tbAdresse, Me.tbCodePostal, Me.tbContactMairie, Me.tbTelOne, Me.tbVille})
+        (New Control() {Me.tbNom, Me.tbAdresse, Me.tbCodePostal, Me.tbContactMairie, Me.tbTelOne, Me.tbVille})
 
         For Each controlCur As Control In controls
             If controlCur.Text.Trim.Length = 0 Then
@@ -38,6 +38,7 @@ Public Class frmMairie
             Dim mairie = dc.FournMags.FirstOrDefault(Function(f) f.raison_sociale = tbNom.Text)
             If mairie IsNot Nothing Then
                 SyvozaMessage.Show("Cette établissement existe déjà. Vous pouvez le sélectionner dans la liste", "Erreur de saisie")
+                Me.DialogResult = Windows.Forms.DialogResult.None
                 Exit Sub
             End If
 

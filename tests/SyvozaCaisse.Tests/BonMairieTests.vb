@@ -66,10 +66,12 @@ Public Class BonMairieTests
                                 Clic(f, "btOK")
                                 Saisir(f, "tbAdresse", "Rue")
                                 Clic(f, "btOK")
+                                Saisir(f, "tbNom", "")
+                                Clic(f, "btOK")
                                 Assert.Equal(-1, f.IdMairie)
                             End Sub)
         Menu("mnuMairie")
-        Assert.Equal({"Tous les champs sont obligatoires", "Cette établissement existe déjà. Vous pouvez le sélectionner dans la liste"}, Messages)
+        Assert.Equal({"Tous les champs sont obligatoires", "Cette établissement existe déjà. Vous pouvez le sélectionner dans la liste", "Tous les champs sont obligatoires"}, Messages)
         Assert.Equal(nb, Exec("SELECT COUNT(*) FROM dbo.FournMag"))
 
         ' Bon sans numéro, puis sans nom ni téléphone du client, puis sans mairie choisie : rien n'est enregistré.
