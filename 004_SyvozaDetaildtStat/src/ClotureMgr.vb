@@ -337,7 +337,7 @@ Public NotInheritable Class ClotureMgr
             Dim lstMagDatesRedondant = (From c In db.Caisses
                                         Join t In db.Tickets On c.id Equals t.idCaisse
                                         Where magList.Contains(c.idMag) And c.date >= startDate And c.date <= endDate
-                                        Group By idMag = c.idMag, monthNumber = c.date.Month Into Group
+                                        Group By idMag = c.idMag, yearNumber = c.date.Year, monthNumber = c.date.Month Into Group
                                         Select idMag, d = cTools.FirstDayOfMonth(Group.Min(Function(x) x.c.date))).Distinct.ToList()
             Dim lstMagDatesClotures = (From t In db.TotalPeriodes Where t.typePeriode = TypePeriodeFiscale.Mois And magList.Contains(t.idMag) And t.dateDebut >= startDate And t.dateDebut <= endDate Select t.idMag, d = t.dateDebut).ToList()
 
@@ -385,7 +385,7 @@ Public NotInheritable Class ClotureMgr
             Dim lstMagDatesClosableRedondant = (From c In db.Caisses
                                                 Join t In db.Tickets On c.id Equals t.idCaisse
                                                 Where magList.Contains(c.idMag) And c.date >= sDateDebut And c.date <= sDateFin
-                                                Group By idMag = c.idMag, monthNumber = c.date.Month Into Group
+                                                Group By idMag = c.idMag, yearNumber = c.date.Year, monthNumber = c.date.Month Into Group
                                                 Select idMag, d = cTools.FirstDayOfMonth(Group.Min(Function(x) x.c.date))).Distinct.ToList()
 
             lisMagRedondant = lstMagDatesClosableRedondant.Select(Function(x) x.idMag).Distinct.ToList
