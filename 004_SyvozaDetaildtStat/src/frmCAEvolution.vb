@@ -409,17 +409,17 @@ Partial Public Class frmCAEvolution
                 Try
                     ' New DateTime throws for 29 February in a non-leap year. The catch leaves
                     ' that day-name cell empty while the row still takes the other years' figures.
-                    gr.Item(colDef.NbJour3) = WeekdayName(Weekday(New DateTime(refYear, refMonth, jour), Microsoft.VisualBasic.FirstDayOfWeek.Monday), True, FirstDayOfWeek.System)
+                    gr.Item(colDef.NbJour3) = WeekdayName(Weekday(New DateTime(refYear, refMonth, jour), Microsoft.VisualBasic.FirstDayOfWeek.Monday), True, Microsoft.VisualBasic.FirstDayOfWeek.Monday)
                 Catch ex As Exception
 
                 End Try
                 Try
-                    gr.Item(colDef.NbJour2) = WeekdayName(Weekday(New DateTime(refYear - 1, refMonth, jour), Microsoft.VisualBasic.FirstDayOfWeek.Monday), True, FirstDayOfWeek.System)
+                    gr.Item(colDef.NbJour2) = WeekdayName(Weekday(New DateTime(refYear - 1, refMonth, jour), Microsoft.VisualBasic.FirstDayOfWeek.Monday), True, Microsoft.VisualBasic.FirstDayOfWeek.Monday)
                 Catch ex As Exception
 
                 End Try
                 Try
-                    gr.Item(colDef.NbJour1) = WeekdayName(Weekday(New DateTime(refYear - 2, refMonth, jour), Microsoft.VisualBasic.FirstDayOfWeek.Monday), True, FirstDayOfWeek.System)
+                    gr.Item(colDef.NbJour1) = WeekdayName(Weekday(New DateTime(refYear - 2, refMonth, jour), Microsoft.VisualBasic.FirstDayOfWeek.Monday), True, Microsoft.VisualBasic.FirstDayOfWeek.Monday)
                 Catch ex As Exception
 
                 End Try
