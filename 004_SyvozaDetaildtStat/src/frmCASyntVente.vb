@@ -362,6 +362,9 @@ Partial Public Class frmCASyntVente
 				.Cols(colDef.margeNette).Visible = Me.chkDisplayAchats.Checked And Utils.CanViewPA
 				.Cols(colDef.pourcMargeNette).Visible = Me.chkDisplayAchats.Checked And Utils.CanViewPA
 
+				.Cols(colDef.totVenteReel).Visible = Me.chkDisplayVentesReel.Checked
+				.Cols(colDef.nbPieceReel).Visible = Me.chkDisplayVentesReel.Checked
+				.Cols(colDef.nbVenteReel).Visible = Me.chkDisplayVentesReel.Checked
 				.Cols(colDef.panMoyReel).Visible = Me.chkDisplayVentesReel.Checked
 				.Cols(colDef.nbPcVteReel).Visible = Me.chkDisplayVentesReel.Checked
 				.Cols(colDef.remise).Visible = Me.chkDisplayReduc.Checked
@@ -457,6 +460,7 @@ Partial Public Class frmCASyntVente
 		' matches the "yyyy" text of that column.
 		ChangeVisualisation()
 		If currentDV.Count = 0 Then
+			Me.EndDatabaseSearch()
 			Return 0
 		End If
 
