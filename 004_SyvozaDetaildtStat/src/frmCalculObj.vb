@@ -227,7 +227,9 @@ Public Class frmCalculObj
 
             If numRow = 1 AndAlso CoefData IsNot Nothing Then
                 idMag = dvStatCAJourSem(numCol).Item("idMag")
-                CType(CoefData.Item(idMag), Double())(day) = dvStatCAJourSem(numCol).Item("CA")
+                If numDay <> 0 Then
+                    CType(CoefData.Item(idMag), Double())(day) = CDbl(dvStatCAJourSem(numCol).Item("CA")) / numDay
+                End If
 
             End If
 
@@ -575,8 +577,10 @@ Public Class frmCalculObj
             rbMontant.Visible = False
             tbMontant.Visible = False
         Else
-            rbMontant.Visible = True
-            tbMontant.Visible = True
+            If magKList.Count = 1 AndAlso monthList.Count = 1 Then
+                rbMontant.Visible = True
+                tbMontant.Visible = True
+            End If
         End If
     End Sub
 

@@ -276,10 +276,10 @@ Public Class ObjectifsTests
                                          Ctl(Of Control)(f, "tbMontant").Text = "620"
                                          Clic(f, "btOK")
                                      End Sub))
-        ' D : 1300 x 1,1 ; poids 2025 lundi 1000 / 400 = 2,5, mardi à vendredi 1, samedi 1,25 ; 34,5 sur mars 2026.
+        ' D : 1300 x 1,1 ; poids 2025 par jour de vente : lundi 200 / 100 = 2, mardi à samedi 1 ; 31 sur mars 2026.
         Dim o = ObjMars(d)
         Assert.Equal(1430D, o.Values.Sum())
-        Assert.Equal({0D, 103.62D, 41.45D, 51.81D, 41.46D}, {o(1), o(2), o(3), o(7), o(31)})
+        Assert.Equal({0D, 92.26D, 46.13D, 46.13D, 46.1D}, {o(1), o(2), o(3), o(7), o(31)})
         o = ObjMars(e)
         Assert.Equal(620D, o.Values.Sum())
         Assert.Equal({0D, 23.85D, 23.75D}, {o(1), o(2), o(31)})
