@@ -176,6 +176,8 @@ Public Class frmCompareObjCADetail
       ' False, so no tooltip is shown.
       If row >= firstDataRow AndAlso CBool(fgResult(row, colDef.HasComment)) Then
         tTip.SetToolTip(fgResult, CStr(fgResult(row, colDef.Comment)))
+      Else
+        tTip.SetToolTip(fgResult, String.Empty)
       End If
     End Sub
 
