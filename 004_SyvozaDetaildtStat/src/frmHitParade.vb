@@ -193,6 +193,7 @@ Public Class frmHitParade
 
 
         Me.ucDateSel.Store()
+        Me.hasDivers = False
 
         Dim tot, total, PAT, patLigne As Double
         Dim actualQtt, qtt As Decimal
@@ -221,7 +222,7 @@ Public Class frmHitParade
         If Me.typeStat = defs.TypeStatEnum.achat Then
 
             If Utils.CanViewPA Then
-                Me.lblResume.Text = String.Format("Montant: {0:C}; Qte.: {1:G}; Marge: {2:F2}", total, actualQtt, Math.Round(PAT / total, 2))
+                Me.lblResume.Text = String.Format("Montant: {0:C}; Qte.: {1:G}; Marge: {2:F2}", total, actualQtt, If(total <> 0, Math.Round(PAT / total, 2), 0.0))
             Else
                 Me.lblResume.Text = String.Format("Qte.: {0:G}", actualQtt)
             End If
@@ -319,6 +320,7 @@ Public Class frmHitParade
             p2.AddParam("qtt", CDec(0), ParameterDirection.Output)
         End If
 
+        Try
         MyBase.BeginDatabaseSearch()
 
         v(0) = Me.currentDV.TableViewName
@@ -443,8 +445,10 @@ Public Class frmHitParade
 
         Next
 
-        p1.Dispose()
-        p2.Dispose()
+        Finally
+            p1.Dispose()
+            p2.Dispose()
+        End Try
 
         Return nbrItems + 1
     End Function
