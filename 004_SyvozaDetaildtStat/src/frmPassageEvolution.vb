@@ -473,15 +473,15 @@ Public Class frmPassageEvolution
                 r(16) = 0
                 r(17) = 0
                 Try
-                    r(15) = WeekdayName(Weekday(New Date(refYear, refMonth, i), vbMonday), True, FirstDayOfWeek.System)
+                    r(15) = WeekdayName(Weekday(New Date(refYear, refMonth, i), vbMonday), True, vbMonday)
                 Catch ex As Exception
                 End Try
                 Try
-                    r(9) = WeekdayName(Weekday(New Date(refYear - 1, refMonth, i), vbMonday), True, FirstDayOfWeek.System)
+                    r(9) = WeekdayName(Weekday(New Date(refYear - 1, refMonth, i), vbMonday), True, vbMonday)
                 Catch ex As Exception
                 End Try
                 Try
-                    r(5) = WeekdayName(Weekday(New Date(refYear - 2, refMonth, i), vbMonday), True, FirstDayOfWeek.System)
+                    r(5) = WeekdayName(Weekday(New Date(refYear - 2, refMonth, i), vbMonday), True, vbMonday)
                 Catch ex As Exception
                 End Try
             Next
@@ -733,12 +733,13 @@ Public Class frmPassageEvolution
         Dim msgBox As New frmMessageBox
         msgBox.YesText = "Passages"
         msgBox.NoText = "Transformation"
-        If msgBox.ShowDialog("Voules-vous afficher le graphe des passages ou celui du taux de transformation ?", _
+        Dim res As Windows.Forms.DialogResult = msgBox.ShowDialog("Voules-vous afficher le graphe des passages ou celui du taux de transformation ?", _
                                "Graphe d'évolution", _
                                SyvozaMessageBoxButtons.YesNoCancel, _
-                               System.Windows.Forms.MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+                               System.Windows.Forms.MessageBoxIcon.Question)
+        If res = Windows.Forms.DialogResult.Yes Then
             _PrintGraphPassages(fileName)
-        Else
+        ElseIf res = Windows.Forms.DialogResult.No Then
             _PrintGraphRealisation(fileName)
         End If
 
@@ -787,7 +788,7 @@ Public Class frmPassageEvolution
                 ttl = ttl & vbCrLf & lblMag.Text
             End If
             r = fgResult.Rows(totalRow)
-            ttl = ttl & vbCrLf & String.Format("Totaux    : P1={0:p}, P2={1:p}, P3={2:p}", r(colDef.Passages1), r(colDef.Passages2), r(colDef.Passages3))
+            ttl = ttl & vbCrLf & String.Format("Totaux    : P1={0:n0}, P2={1:n0}, P3={2:n0}", r(colDef.Passages1), r(colDef.Passages2), r(colDef.Passages3))
             ttl = ttl & vbCrLf & String.Format("Evolutions: P2/P1={0:P}, P3/P1={1:P}, P3/P2={2:P}", r(colDef.diffPass2_1), r(colDef.diffPass3_1), r(colDef.diffPass3_2))
             graph.SetTitle(ttl)
             graph.SetGrid(fgResult)
