@@ -63,10 +63,10 @@ Public Class frmPassageRepart
                             Where (s.date >= UcDateRange1.StartDate) And (s.date <= UcDateRange1.EndDate) _
                             And (MyId.Contains(s.idMag))
 
-            ' The hour is taken from the first two characters of heure and must match the Hour
+            ' The hour is taken from heure through convertion and must match the Hour
             ' keys used for passages.
-            Dim lstCa = From s In lstvente _
-                            Group By key = CInt(s.heure.Substring(0, 2)) Into ca = Sum(s.prixVente * s.quantite) Order By key
+            Dim lstCa = (From s In lstvente.AsEnumerable() _
+                            Group By key = convertion(s.heure) Into ca = Sum(s.prixVente * s.quantite) Order By key).ToList()
 
             ' Only hours with passages get a row; sales or revenue in an hour without passages are
             ' not shown.

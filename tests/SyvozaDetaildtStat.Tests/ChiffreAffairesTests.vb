@@ -374,7 +374,8 @@ Public Class ChiffreAffairesTests
 
     ''' <summary>
     ''' Passages par heure (dbo.passage), tickets de vente (hors règlements seuls) et C.A. (statVente)
-    ''' des magasins choisis ; seules les heures qui ont des passages ; taux du total : ventes / passages.
+    ''' des magasins choisis (heures de vente sur 3 ou 4 chiffres) ; seules les heures qui ont des passages ;
+    ''' taux du total : ventes / passages.
     ''' </summary>
     <Fact>
     Public Sub PassageRepart_ParHeure()
@@ -388,7 +389,7 @@ Public Class ChiffreAffairesTests
         For Each p In {(magA, 9, 10), (magA, 10, 20), (magB, 9, 50)}
             Exec("INSERT INTO dbo.Passage (idCaisse, heure, cnt) SELECT id, @p1, @p2 FROM dbo.Caisse WHERE idMag = @p0 AND date = @p3", p.Item1, j.AddHours(p.Item2), p.Item3, j)
         Next
-        For Each v In {("0915", 2D, 20D), ("1030", 1D, 30D), ("1100", 1D, 15D)}
+        For Each v In {("0915", 2D, 20D), ("930", 1D, 10D), ("1030", 1D, 30D), ("1100", 1D, 15D)}
             Exec("INSERT INTO dbo.StatVente (idMag, idArt, idMod, date, heure, quantite, prixAchat, prixVente) VALUES (@p0, 0, 0, @p1, @p2, @p3, 1, @p4)", magA, j, v.Item1, v.Item2, v.Item3)
         Next
         Using frm As New frmPassageRepart
@@ -398,9 +399,9 @@ Public Class ChiffreAffairesTests
                       Clic(f, "btSearch")
                       Dim g = Grille(f)
                       Assert.Equal(2, g.Rows.Count - g.Rows.Fixed - 1)
-                      Assert.Equal({10, 1, 0.1, 40}, Vals(g, Ligne(g, 0, 9), 1, 2, 3, 4))
+                      Assert.Equal({10, 1, 0.1, 50}, Vals(g, Ligne(g, 0, 9), 1, 2, 3, 4))
                       Assert.Equal({20, 1, 0.05, 30}, Vals(g, Ligne(g, 0, 10), 1, 2, 3, 4))
-                      Assert.Equal({30, 2, 0.0667, 70}, Vals(g, TotalRow(g), 1, 2, 3, 4))
+                      Assert.Equal({30, 2, 0.0667, 80}, Vals(g, TotalRow(g), 1, 2, 3, 4))
                   End Sub)
         End Using
     End Sub
