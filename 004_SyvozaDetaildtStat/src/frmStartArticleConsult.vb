@@ -106,7 +106,7 @@ Partial Public Class frmStartArticleConsult
                 ' kept.
                 Dim qList = From s In .StatAchats Where s.idArt = Me.idArt _
                                 And s.date >= Me.ucDateASel.StartDate() _
-                                And s.date <= Me.ucDateASel.EndDate.AddDays(1) _
+                                And s.date < Me.ucDateASel.EndDate.AddDays(1) _
                                 Group s By idMag = s.idMag Into qtt = Sum(s.quantite), pa = Sum(s.prixAchat * s.quantite), _
                                 pv = Sum(s.prixVente * s.quantite)
                 Dim faList = _
@@ -138,7 +138,7 @@ Partial Public Class frmStartArticleConsult
             If Me.ucDateVSel IsNot Nothing Then
                 Dim qList = From s In .StatVentes Where s.idArt = Me.idArt _
                                 And s.date >= Me.ucDateVSel.StartDate() _
-                                And s.date <= Me.ucDateVSel.EndDate.AddDays(1) _
+                                And s.date < Me.ucDateVSel.EndDate.AddDays(1) _
                                 Group s By idMag = s.idMag Into qtt = Sum(s.quantite), pa = Sum(s.prixAchat * s.quantite), _
                                 pv = Sum(s.prixVente * s.quantite)
                 Dim faList = _
@@ -172,7 +172,7 @@ Partial Public Class frmStartArticleConsult
                 ' summed per ordering store.
                 Dim qList = (From c In .Commandes Join lc In .LigneComs On c.id Equals lc.idCom
                     Join f In .FournMags On c.idFourn Equals f.id
-                    Where f.type = 1 And lc.idArt = Me.idArt And c.dateCom >= Me.ucDateCom.StartDate And c.dateCom <= Me.ucDateCom.EndDate.AddDays(1)
+                    Where f.type = 1 And lc.idArt = Me.idArt And c.dateCom >= Me.ucDateCom.StartDate And c.dateCom < Me.ucDateCom.EndDate.AddDays(1)
                     Group By idMag = c.idMag Into qttRest = Sum(lc.quantiteRest)).ToDictionary(Function(x) x.idMag, Function(y) y.qttRest)
                 For i As Integer = 1 To Me.fgResult.Rows.Count - 1
                     Dim idMag As Integer = Me.fgResult(i, colDef.idMag)
