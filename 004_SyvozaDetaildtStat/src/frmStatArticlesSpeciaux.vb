@@ -67,7 +67,7 @@ Public Class frmStatArticlesSpeciaux
         Return MyBase.ShowDialog()
     End Function
 
-    Protected Shadows Sub InitializeDialog()
+    Protected Overrides Sub InitializeDialog()
         MyBase.InitializeDialog()
 
         ' The salesperson filter is offered only when exactly one store is selected or only one

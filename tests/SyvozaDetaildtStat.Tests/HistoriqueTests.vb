@@ -85,6 +85,8 @@ Public Class HistoriqueTests
             Vente(a.m(0), a.arts(v.Item1), v.Item3, v.Item4, v.Item5, If(v.Item1 = 0, 50, 15))
             Exec("UPDATE dbo.StatVente SET idVendeur = @p0 WHERE idArt = @p1 AND date = @p2", vend(v.Item2), a.arts(v.Item1), v.Item3)
         Next
+        ' The seller filter is offered for a single store.
+        gMagSelector.SetSelection({a.m(0)})
         Dim f As New frmStatArticlesSpeciaux
         Ouvre(f, Function() f.ShowDialog(TypeArticleSpecial.CarteCadeau),
             Sub()
