@@ -351,14 +351,14 @@ Private _idVendeur As Integer = -1
                 proc.AddParam("idTail", CType(Me.idTail, Object), ParameterDirection.Output)
                 proc.AddParam("idLong", CType(Me.idLong, Object), ParameterDirection.Output)
                 proc.Exec()
-                ' Me.idMod is overwritten with the procedure output. A value of -1 means the
+                ' The procedure output is read into a local model id. A value of -1 means the
                 ' article has no model and raises an exception.
-                Me.idMod = proc.IntParamValue("idMod")
-                If Me.idMod <> -1 Then
+                Dim artIdMod As Integer = proc.IntParamValue("idMod")
+                If artIdMod <> -1 Then
                     Using dlg As New frmStatConsult
                         dlg.IdVendeur = Me.IdVendeur
                         dlg.NomVendeur = Me.NomVendeur
-                        dlg.SetModelData(Me.idMod, idArt, proc.IntParamValue("idCoul"), proc.IntParamValue("idTail"), proc.IntParamValue("idLong"))
+                        dlg.SetModelData(artIdMod, idArt, proc.IntParamValue("idCoul"), proc.IntParamValue("idTail"), proc.IntParamValue("idLong"))
                         dlg.SetDateInfo(Me.ucDateASel, Me.ucDateVSel)
                         ' The child dialog opens in article mode over all stations' stores and
                         ' reuses this dialog's date ranges and seller. Using disposes it when it
