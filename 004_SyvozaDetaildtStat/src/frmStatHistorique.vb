@@ -389,7 +389,7 @@ Public Class frmStatHistorique
         End Select
         ' c counts boundaries crossed, so the number of periods is c + 1. This only warns: an
         ' empty string clears the icon, and nothing blocks the search.
-        If c > groupList(CInt(curGroupBy)).maxLinesGroup Then
+        If c + 1 > groupList(CInt(curGroupBy)).maxLinesGroup Then
             s = "Attention: le graphique sera limité aux " & groupList(CInt(curGroupBy)).maxLinesGroup & " premiers éléments de la plage de date sélectionnée"
         End If
 
