@@ -146,6 +146,7 @@ Public Class frmStatHitPDetail
 
 
         ' Grid column i shows shop dv(i - 1), with the shop's initials in row 0.
+        Try
         For i = 1 To dv.Count
             idMag = dv(i - 1)("id")
             fgStat(0, i) = dv(i - 1)("initiales")
@@ -166,11 +167,13 @@ Public Class frmStatHitPDetail
             End If
 
         Next
+        Finally
         ps2.Dispose()
         ps.Dispose()
         ps3.Dispose()
 
         fgStat.EndUpdate()
+        End Try
         ' Runs after EndUpdate so the widths are measured on the filled cells.
         fgStat.AutoSizeCols()
     End Sub
