@@ -279,6 +279,7 @@ Partial Public Class frmStatRecherche
         btClient.Visible = Me.UcGCFilter1.SelectedMode = GCFilterMode.ClientOnly 'Montrer le bouton du client que si on sélectionne les clients
         lblClients.Visible = btClient.Visible
         _idClient = -1
+        lblClients.Text = "Tous clients"
         _idVendeur = -1
         lblVendeur.Text = "Tous vendeurs"
         UpdateVendeurVisibility()
