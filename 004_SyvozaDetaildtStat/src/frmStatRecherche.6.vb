@@ -188,12 +188,12 @@ Partial Public Class frmStatRecherche
                             If oAssorti.ContainsKey(fgResult(i, 39)) Then
                                 sAssorti = """" & oAssorti.Item(fgResult(i, 39)) & """"
                             Else
-                                sAssorti = """"
+                                sAssorti = """"""
                             End If
                             If oRefs.ContainsKey(fgResult(i, 39)) Then
                                 sRef = """" & oRefs.Item(fgResult(i, 39)) & """"
                             Else
-                                sRef = """"
+                                sRef = """"""
                             End If
                             Dim idArt As Long = fgResult(i, 0)
                             oArtRes = oResults.Where(Function(x) x.idArt = idArt).ToList
