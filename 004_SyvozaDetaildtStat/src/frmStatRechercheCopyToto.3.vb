@@ -203,6 +203,7 @@ Partial Public Class frmStatRechercheCopyToto
         ' Client and seller choices are reset because they depend on the sale type mode just
         ' changed.
         _idClient = -1
+        lblClients.Text = "Tous clients"
         _idVendeur = -1
         lblVendeur.Text = "Tous vendeurs"
         UpdateVendeurVisibility()
