@@ -142,6 +142,7 @@ Public Class frmStatRemises
         DSRechMod.Fill()
 
         If dvRechMod.Count = 0 Then
+            EndDatabaseSearch()
             Return 0
         End If
 
@@ -166,7 +167,7 @@ Public Class frmStatRemises
                 proc.ChangeParamValue("idMod", rhd("idMod"))
                 proc.Exec()
 
-                If proc.IntParamValue("qttAvecRemise") <> 0 OrElse proc.IntParamValue("qttSansRemise") <> 0 Then
+                If proc.DecParamValue("qttAvecRemise") <> 0 OrElse proc.DecParamValue("qttSansRemise") <> 0 Then
                     r = fgResult.Rows.Add
                     nCount += 1
 
@@ -219,7 +220,7 @@ Public Class frmStatRemises
         MyBase.ComputeTotal(clearGrid)
         r = fgResult.Rows(totalRow)
 
-        If CInt(r(colDef.qttSansRemise)) + CInt(r(colDef.qttAvecRemise)) = 0 Then
+        If CDec(r(colDef.qttSansRemise)) + CDec(r(colDef.qttAvecRemise)) = 0 Then
             r.Item(colDef.pQttRemise) = 0
             r.Item(colDef.pvmSansRemise) = ""
             r.Item(colDef.pvmAvecRemise) = ""
@@ -229,7 +230,7 @@ Public Class frmStatRemises
             r.Item(colDef.pvmAvecRemise) = CDec(r.Item(colDef.pvtIncluantRemise)) / (CDec(r.Item(colDef.qttSansRemise)) + CDec(r.Item(colDef.qttAvecRemise)))
         End If
 
-        If CDbl(r.Item(colDef.pvmSansRemise)) = 0 Then
+        If Not IsNumeric(r.Item(colDef.pvmSansRemise)) OrElse CDbl(r.Item(colDef.pvmSansRemise)) = 0 Then
             r.Item(colDef.pPVMRemise) = 0
         Else
             r.Item(colDef.pPVMRemise) = 1 - CDbl(r.Item(colDef.pvmAvecRemise)) / CDbl(r.Item(colDef.pvmSansRemise))
