@@ -421,9 +421,8 @@ Public Class frmStockStatV
                 Dim i As Integer
 
                 For i = firstDataRow To lastDataRow
-                    ' CInt rounds a fractional quantity to the nearest integer, with halves to
-                    ' even (2.5 gives 2).
-                    dblPaTotal = dblPaTotal + CInt(fgResult(i, colDef.qtt)) * CDbl(fgResult(i, colDef.pa))
+                    ' The quantity keeps its fractional part (2.5 stays 2.5).
+                    dblPaTotal = dblPaTotal + CDbl(fgResult(i, colDef.qtt)) * CDbl(fgResult(i, colDef.pa))
                 Next
                 .Item(colDef.pa) = dblPaTotal
             End If
@@ -496,6 +495,17 @@ Public Class frmStockStatV
 
     Private Sub _cmdShowCritCol_PressedChanged(sender As Object, e As EventArgs) Handles _cmdShowCritCol.PressedChanged
        fgResult.Cols(colDef.Criteres).Visible = _cmdShowCritCol.Pressed
+       If _cmdShowCritCol.Pressed Then
+          For i As Integer = firstDataRow To lastDataRow
+             If fgResult(i, colDef.idMod) IsNot Nothing Then
+                Dim idModulo As Integer = CInt(fgResult(i, colDef.idMod))
+                If Not hashModCrit.ContainsKey(idModulo) Then
+                   hashModCrit(idModulo) = GetModCrit(idModulo)
+                End If
+                fgResult(i, colDef.criteres) = hashModCrit(idModulo)
+             End If
+          Next
+       End If
     End Sub
 
     Private Sub _cmdShowObsCol_PressedChanged(sender As Object, e As EventArgs) Handles _cmdShowObsCol.PressedChanged
