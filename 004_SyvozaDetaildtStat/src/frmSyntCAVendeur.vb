@@ -145,6 +145,7 @@ Public Class frmSyntCAVendeur
         DSSynthCAVendeur.Fill()
 
         If dvSynthCAVendeur.Count = 0 Then
+            EndDatabaseSearch()
             Return 0
         End If
 
