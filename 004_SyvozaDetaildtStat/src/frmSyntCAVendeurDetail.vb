@@ -183,6 +183,7 @@ Public Class frmSyntCAVendeurDetail
     Me.DSDetailCAVendeur.Fill(filter, TableViewNames)
     ' With no rows, the grid is left as it is and 0 is returned.
     If Me.dvStatDetailCAVendeur.Count = 0 Then
+      Me.EndDatabaseSearch()
       Return 0
     End If
     Me.EndDatabaseSearch()
