@@ -131,7 +131,11 @@ Partial Public Class frmVentesEvolutionBase
         typeReq = typeReqEnum.elem
         ColList = myColList
         lblTitle.Visible = False
+        elemSel.Visible = True
         gbPeriode.Visible = True
+        btSearch.Visible = True
+        stBarMnuColSel.Enabled = True
+        AutoSearch = False
         ' A fresh dictionary with every colMenu member set to True, so all column groups start
         ' visible and every lookup in PrepareGrid2 finds its key.
         colGroupValues = New Dictionary(Of colMenu, Boolean)
