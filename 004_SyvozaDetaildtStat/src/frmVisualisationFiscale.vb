@@ -120,9 +120,12 @@ Public Class frmVisualisationFiscale
             Else
                 ' Columns 1, 2 and 3 of fgExercice take the totals of types 0, 1 and 2 in that
                 ' order.
-                row.Item(1) = totalsForMagasin.First(Function(x) x.typePeriode = 0).totalVenteTTC
-                row.Item(2) = totalsForMagasin.First(Function(x) x.typePeriode = 1).totalVenteTTC
-                row.Item(3) = totalsForMagasin.First(Function(x) x.typePeriode = 2).totalVenteTTC
+                Dim tot0 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = 0)
+                Dim tot1 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = 1)
+                Dim tot2 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = 2)
+                row.Item(1) = If(tot0 Is Nothing, 0, tot0.totalVenteTTC)
+                row.Item(2) = If(tot1 Is Nothing, 0, tot1.totalVenteTTC)
+                row.Item(3) = If(tot2 Is Nothing, 0, tot2.totalVenteTTC)
             End If
         Next
         fgExercice.AutoSizeCols()
