@@ -96,7 +96,12 @@ Public Class ucDetStatArt
         ' Any conversion failure leaves the ratio empty instead of raising.
         Try
             ' This is the sale to purchase price ratio, for example 15 / 10 gives 1.5.
-            Me.lblTxMarque.Value = CDbl(Me.lblPV.Value) / CDbl(Me.lblPA.Value)
+            Dim pa As Double = CDbl(Me.lblPA.Value)
+            If pa = 0 Then
+                Me.lblTxMarque.Value = Nothing
+            Else
+                Me.lblTxMarque.Value = CDbl(Me.lblPV.Value) / pa
+            End If
         Catch ex As Exception
             Me.lblTxMarque.Value = Nothing
         End Try
