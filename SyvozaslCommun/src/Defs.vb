@@ -5,7 +5,7 @@ Namespace defs
 
     ''' <summary>
     ''' Type de statistique. 1 achats, 2 ventes, 3 comparatif sur la base des achats, 4 comparatif
-    ''' sur la base des ventes (frmStatRecherche.5 compare avec 1 et 3 ; GetStatTotals reçoit la valeur).
+    ''' sur la base des ventes (frmStatRecherche.Results compare avec 1 et 3 ; GetStatTotals reçoit la valeur).
     ''' </summary>
     Public Enum TypeStatEnum
         achat = 1

@@ -59,7 +59,7 @@ Partial Public Class frmStatRecherche
         IdFourn
         IdMag
         LastCol
-        ' The same columns under the names frmStatRecherche.3.vb uses
+        ' The same columns under the names frmStatRecherche.ResultGrid.vb uses
         CodeB_EAN = EAN
         NomMod = Model
         Couleur = Coul

@@ -107,7 +107,7 @@ Partial Public Class frmStatRechercheCopyToto
         StockDepots
         StockCommande
         CoulTaille
-        ' Column indexes of _myColList under the names frmStatRechercheCopyToto.7.vb uses. The menu
+        ' Column indexes of _myColList under the names frmStatRechercheCopyToto.Results.vb uses. The menu
         ' members above keep values apart from them, so no two names share a value.
         idart = 0
         EAN = 1

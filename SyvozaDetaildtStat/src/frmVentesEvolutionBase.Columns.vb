@@ -136,7 +136,7 @@ Partial Public Class frmVentesEvolutionBase
     Public Enum typeReqEnum
         elem
         mois
-        ' The per-store or per-client request (frmVentesEvolutionBase.5.vb's name for elem).
+        ' The per-store or per-client request (frmVentesEvolutionBase.Evolutions.vb's name for elem).
         Objectif = elem
     End Enum
 
