@@ -559,11 +559,11 @@ Private _idVendeur As Integer = -1
     Private Sub btChangeGrouping_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btChangeGrouping.Click
         ' Static keeps the toggle between clicks for this form instance. The first click passes
         ' True to RefreshControlModel.
-        Static groupByCoul As Boolean = False
-        groupByCoul = Not groupByCoul
-        Me.ucCTLStat1.RefreshControlModel(Me.isCTL, groupByCoul)
+        Static groupByMag As Boolean = False
+        groupByMag = Not groupByMag
+        Me.ucCTLStat1.RefreshControlModel(Me.isCTL, groupByMag)
 
-        If groupByCoul Then
+        If groupByMag Then
             Me.btChangeGrouping.Text = "Grouper par couleur"
         Else
             Me.btChangeGrouping.Text = "Grouper par magasin"
