@@ -89,7 +89,7 @@ Public Class frmVisualisationFiscale
             ' store and types 0, 1 and 2.
             clotureExerciceQuery = (From t In db.TotalPeriodes
                                     Where gMagSelector.SelectedElemListOfInt.Contains(t.idMag) And
-                                    (t.typePeriode = 1 OrElse t.typePeriode = 2 OrElse t.typePeriode = 0)
+                                    (t.typePeriode = defs.TypePeriodeFiscale.AnnCourant OrElse t.typePeriode = defs.TypePeriodeFiscale.AnnPrecedent OrElse t.typePeriode = defs.TypePeriodeFiscale.Perpetuel)
                                     Select t).ToList()
 
             ' Both date bounds are inclusive. Rows are ordered by store then start date, and
@@ -120,9 +120,9 @@ Public Class frmVisualisationFiscale
             Else
                 ' Columns 1, 2 and 3 of fgExercice take the totals of types 0, 1 and 2 in that
                 ' order.
-                Dim tot0 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = 0)
-                Dim tot1 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = 1)
-                Dim tot2 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = 2)
+                Dim tot0 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = defs.TypePeriodeFiscale.Perpetuel)
+                Dim tot1 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = defs.TypePeriodeFiscale.AnnCourant)
+                Dim tot2 = totalsForMagasin.FirstOrDefault(Function(x) x.typePeriode = defs.TypePeriodeFiscale.AnnPrecedent)
                 row.Item(1) = If(tot0 Is Nothing, 0, tot0.totalVenteTTC)
                 row.Item(2) = If(tot1 Is Nothing, 0, tot1.totalVenteTTC)
                 row.Item(3) = If(tot2 Is Nothing, 0, tot2.totalVenteTTC)
@@ -139,11 +139,11 @@ Public Class frmVisualisationFiscale
             Select Case tpr.typePeriode
                 ' Only types 5, 4 and 3 set the period text; any other type leaves the Période
                 ' cell empty.
-                Case 5
+                Case defs.TypePeriodeFiscale.Jour
                     row.Item(colDef.strPeriode) = tpr.dateDebut.ToShortDateString()
-                Case 4
+                Case defs.TypePeriodeFiscale.Mois
                     row.Item(colDef.strPeriode) = tpr.dateDebut.ToString("MM/yyyy")
-                Case 3
+                Case defs.TypePeriodeFiscale.Ann
                     row.Item(colDef.strPeriode) = tpr.dateDebut.ToString("yyyy")
             End Select
             row.Item(colDef.totalTTC) = tpr.totalVenteTTC
