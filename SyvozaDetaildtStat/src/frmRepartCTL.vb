@@ -224,9 +224,9 @@ Public Class frmRepartCTL
     Private Sub ucCTLStat1_ZoomArticle(ByVal idArt As Long) Handles ucCTLStat1.ZoomArticle
         If idArt < 0 Then Return
         Using proc As New slConnect.cProcExec("GetModFromArt")
-            proc.AddParam("idArt", CType(idArt, Object))
+            proc.AddParam("idArt", idArt)
             For Each nom As String In New String() {"idMod", "idCoul", "idTail", "idLong"}
-                proc.AddParam(nom, CType(0, Object), ParameterDirection.Output)
+                proc.AddParam(nom, 0, ParameterDirection.Output)
             Next
             proc.Exec()
             If proc.IntParamValue("idMod") = -1 Then Throw New slTools.cTools.SyvozaException("Article non trouvé dans la base !")

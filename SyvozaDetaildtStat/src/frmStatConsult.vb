@@ -345,11 +345,11 @@ Private _idVendeur As Integer = -1
         ' id.
         If typeConsult <> StatConsultType.ARTICLE AndAlso Not displayAllMag AndAlso idArt >= 0 Then
             Using proc As New cProcExec("GetModFromArt")
-                proc.AddParam("idArt", CType(idArt, Object))
-                proc.AddParam("idMod", CType(Me.idMod, Object), ParameterDirection.Output)
-                proc.AddParam("idCoul", CType(Me.idCoul, Object), ParameterDirection.Output)
-                proc.AddParam("idTail", CType(Me.idTail, Object), ParameterDirection.Output)
-                proc.AddParam("idLong", CType(Me.idLong, Object), ParameterDirection.Output)
+                proc.AddParam("idArt", idArt)
+                proc.AddParam("idMod", Me.idMod, ParameterDirection.Output)
+                proc.AddParam("idCoul", Me.idCoul, ParameterDirection.Output)
+                proc.AddParam("idTail", Me.idTail, ParameterDirection.Output)
+                proc.AddParam("idLong", Me.idLong, ParameterDirection.Output)
                 proc.Exec()
                 ' The procedure output is read into a local model id. A value of -1 means the
                 ' article has no model and raises an exception.
