@@ -315,7 +315,7 @@ Public Class frmStockStatV
         Else
             Dim dr As C1DataRow
             Dim stk As Decimal
-            Dim idModulo As Integer
+            Dim idMod As Integer
 
             ' Modifications de l'affichage des colonnes de la grille en fonction du mode "non cumul" ou cumul par modèle
             ChangeVisuOnFill()
@@ -366,7 +366,7 @@ Public Class frmStockStatV
                     End If
                     ' The model id is the key for the criteria cache and, in model mode, for the
                     ' sales lookup.
-                    idModulo = CType(dr.Item("idMod"), Integer)
+                    idMod = CType(dr.Item("idMod"), Integer)
                     If chkNoCumul.Checked Then
                         .Item(colDef.couleur) = dr.Item("couleur")
                         .Item(colDef.idArt) = dr.Item("id")
@@ -374,20 +374,20 @@ Public Class frmStockStatV
                         .Item(colDef.designationArt) = dr.Item("designation")
                         .Item(colDef.taille) = dr.Item("taille")
                         .Item(colDef.longueur) = dr.Item("longueur")
-                        .Item(colDef.idMod) = idModulo
+                        .Item(colDef.idMod) = idMod
                         .Item(colDef.idCoul) = dr.Item("idCoul")
                         .Item(colDef.idTail) = dr.Item("idTail")
                         .Item(colDef.idLong) = dr.Item("idLong")
                     Else
-                        .Item(colDef.idMod) = idModulo
+                        .Item(colDef.idMod) = idMod
                     End If
 
                     ' Vérification de la liste des critères
                     If fgResult.Cols(colDef.criteres).Visible Then
-                        If Not hashModCrit.ContainsKey(idModulo) Then
-                            hashModCrit(idModulo) = GetModCrit(idModulo)
+                        If Not hashModCrit.ContainsKey(idMod) Then
+                            hashModCrit(idMod) = GetModCrit(idMod)
                         End If
-                        .Item(colDef.criteres) = hashModCrit(idModulo)
+                        .Item(colDef.criteres) = hashModCrit(idMod)
                     End If
 
                     ' Recherche de la vente concernant l'article
@@ -396,7 +396,7 @@ Public Class frmStockStatV
                         ' sale cells then stay empty.
                         idL = dvRechStockStatV.Find(dr.Item("id"))
                     Else
-                        idL = dvRechStockStatV.Find(idModulo)
+                        idL = dvRechStockStatV.Find(idMod)
                     End If
                     If idL >= 0 Then
                         dr = dvRechStockStatV.Item(idL)
@@ -498,11 +498,11 @@ Public Class frmStockStatV
        If _cmdShowCritCol.Pressed Then
           For i As Integer = firstDataRow To lastDataRow
              If fgResult(i, colDef.idMod) IsNot Nothing Then
-                Dim idModulo As Integer = CInt(fgResult(i, colDef.idMod))
-                If Not hashModCrit.ContainsKey(idModulo) Then
-                   hashModCrit(idModulo) = GetModCrit(idModulo)
+                Dim idMod As Integer = CInt(fgResult(i, colDef.idMod))
+                If Not hashModCrit.ContainsKey(idMod) Then
+                   hashModCrit(idMod) = GetModCrit(idMod)
                 End If
-                fgResult(i, colDef.criteres) = hashModCrit(idModulo)
+                fgResult(i, colDef.criteres) = hashModCrit(idMod)
              End If
           Next
        End If
