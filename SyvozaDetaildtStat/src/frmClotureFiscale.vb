@@ -490,10 +490,11 @@ Public Class frmClotureFiscale
         lblExerciceInfo.Text = String.Format("Du {0:dd/MM/yyyy} au {1:dd/MM/yyyy}", _startPeriode, _endPeriode)
 
         ' Skipped when IsDevSyvozaMachine is true. Otherwise, a period starting before
-        ' ModuleClotureStartDate keeps the warning label visible.
+        ' ModuleClotureStartDate shows the warning label, and a later one hides it.
         If Not cTools.IsDevSyvozaMachine Then
             If _startPeriode < ClotureMgr.ModuleClotureStartDate Then
                 btCloture.Enabled = False
+                lblWarning2018.Visible = True
             Else
                 lblWarning2018.Visible = False
             End If

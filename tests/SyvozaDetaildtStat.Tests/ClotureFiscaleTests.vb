@@ -280,13 +280,15 @@ Public Class ClotureFiscaleTests
         Assert.Equal({"Clôture fiscale exercice 01/01/2018 - 31/12/2018 150,00"}, Journal(a))
     End Sub
 
-    ''' <summary>A fiscal year starting before ModuleClotureStartDate (2018-01-01): the warning stays and nothing can be closed.</summary>
+    ''' <summary>A previous fiscal year starting before ModuleClotureStartDate (2018-01-01): the warning the current year hid shows again and nothing can be closed.</summary>
     <Fact>
     Public Sub ClotureAvantModule()
         Dim a = Magasin()
         Jour(a, New Date(2017, 8, 1), 10D)
-        Demarrer(New Date(2017, 7, 1), Debut2018)
+        Demarrer(New Date(2018, 7, 1), Debut2018)
         Ecran(New frmClotureFiscale, Sub(f)
+                                         Assert.False(Ctl(Of Label)(f, "lblWarning2018").Visible)
+                                         Choisir(f, "rbPrecedent")
                                          Choisir(f, "rbJour")
                                          Clic(f, "btSearch")
                                          Assert.Equal({"|A||True|False", "False|A|01/08/2017|True|False"}, Lignes(f))
