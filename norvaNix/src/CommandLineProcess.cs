@@ -657,8 +657,10 @@ namespace norvaNix
             }
 
             // Unlike Start(string), these overloads store the command untrimmed and skip the
-            // same-value check, so CmdLineChanged is always raised.
+            // same-value check, so CmdLineChanged is always raised; this one runs it without
+            // arguments.
             m_strCommand = command;
+            m_strArguments = null;
             m_bUseComSpec = useComSpec;
 
             RaiseCmdLineChangedEvent();
@@ -727,14 +729,22 @@ namespace norvaNix
                         Process[] allProcesses = Process.GetProcesses();
                         foreach (Process item in allProcesses)
                         {
-                            if (item.StartTime > m_proc.StartTime
-                                && item.ProcessName.Length > nameLength
-                                && item.ProcessName.Substring(0, nameLength) == m_strCommand)
+                            // A process whose start time cannot be read, such as a protected
+                            // system process, is passed over.
+                            try
                             {
-                                if (proc == null)
-                                    proc = item;
-                                if (item.StartTime < proc.StartTime)
-                                    proc = item;
+                                if (item.StartTime > m_proc.StartTime
+                                    && item.ProcessName.Length > nameLength
+                                    && item.ProcessName.Substring(0, nameLength) == m_strCommand)
+                                {
+                                    if (proc == null)
+                                        proc = item;
+                                    if (item.StartTime < proc.StartTime)
+                                        proc = item;
+                                }
+                            }
+                            catch
+                            {
                             }
                         }
                     }
@@ -933,12 +943,16 @@ namespace norvaNix
             if (m_threadRec == null)
                 return;
 
-            // With no OutputLine listener the buffered data is thrown away instead of read, and
+            // Standard error is read to its end alongside standard output, so a child that fills
+            // it never blocks.
+            System.Threading.Tasks.Task<string> errText = m_proc.StandardError.ReadToEndAsync();
+
+            // With no OutputLine listener the output is read to its end and thrown away, and
             // nothing is raised.
             if (OutputLine == null)
             {
-                m_proc.StandardOutput.DiscardBufferedData();
-                m_proc.StandardError.DiscardBufferedData();
+                m_proc.StandardOutput.ReadToEnd();
+                errText.Wait();
                 return;
             }
 
@@ -946,20 +960,20 @@ namespace norvaNix
 
             try
             {
-                // Standard output is read to the end before standard error is read at all; stderr
-                // lines are therefore always reported after every stdout line, whatever their real
-                // order.
+                // Standard output is reported to its end before standard error; stderr lines are
+                // therefore always reported after every stdout line, whatever their real order.
                 while ((strRead = m_proc.StandardOutput.ReadLine()) != null)
                 {
                     if (m_bUseComSpec)
                     {
                         // While the command interpreter echoes its own prompt and the typed lines,
-                        // output is dropped until the echoed command line itself is seen; the flag
-                        // is set in StartOutputRecording before the thread starts so no early line
-                        // slips through.
+                        // output is dropped until the echoed "echo off", after its prompt, is seen;
+                        // the lines after it are not echoed. The flag is set in
+                        // StartOutputRecording before the thread starts so no early line slips
+                        // through.
                         if (m_bBlockDosOutput)
                         {
-                            if (strRead == CommandLine)
+                            if (strRead.EndsWith(m_cstrEchoOff))
                                 m_bBlockDosOutput = false;
                             continue;
                         }
@@ -984,7 +998,8 @@ namespace norvaNix
 
             try
             {
-                while ((strRead = m_proc.StandardError.ReadLine()) != null)
+                System.IO.StringReader errReader = new System.IO.StringReader(errText.Result);
+                while ((strRead = errReader.ReadLine()) != null)
                 {
                     if (m_encOutput != null)
                     {

@@ -1,4 +1,6 @@
+using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Threading;
 using norvaNix;
 using Xunit;
@@ -78,5 +80,65 @@ public class CommandLineProcessTests
 
         Assert.Equal(new[] { "ls", "ls -l", "echo", null }, events);
         Assert.Null(proc.CommandLine);
+    }
+
+    [Fact]
+    public void FullPipesDoNotBlockTheCommand()
+    {
+        // 288 895 bytes on standard error before standard output closes, read by a listener.
+        var proc = new CommandLineProcess();
+        var lines = new List<string>();
+        var exited = new ManualResetEvent(false);
+        proc.OutputLine += (s, e) => { lock (lines) lines.Add(e.OutputType + ":" + e.Text); };
+        proc.Exited += (s, e) => exited.Set();
+        Assert.True(proc.Start("sh", "-c \"seq 50000 >&2; echo done\""));
+        Assert.True(exited.WaitOne(20000));
+        Assert.Equal("StdOut:done", lines[0]);
+        Assert.Equal("StdErr:50000", lines[50000]);
+
+        // The same on both pipes with no listener at all.
+        var quiet = new CommandLineProcess();
+        var quietExited = new ManualResetEvent(false);
+        quiet.Exited += (s, e) => quietExited.Set();
+        Assert.True(quiet.Start("sh", "-c \"seq 50000; seq 50000 >&2\""));
+        Assert.True(quietExited.WaitOne(20000));
+        Assert.Equal(0, quiet.ExitCode);
+    }
+
+    [Fact]
+    public void ANewCommandWithTheInterpreterFlagLeavesTheEarlierArguments()
+    {
+        var proc = new CommandLineProcess();
+        var lines = new List<string>();
+        var exited = new AutoResetEvent(false);
+        proc.OutputLine += (s, e) => { lock (lines) lines.Add(e.Text); };
+        proc.Exited += (s, e) => exited.Set();
+        Assert.True(proc.Start("echo", "hello"));
+        Assert.True(exited.WaitOne(10000));
+        Assert.True(proc.Start("echo", false));
+        Assert.True(exited.WaitOne(10000));
+        Assert.Equal("echo", proc.CommandLine);
+        Assert.Equal(new[] { "hello", "" }, lines);
+    }
+
+    [Fact]
+    public void InterpreterModeReportsTheCommandsOutput()
+    {
+        // An interpreter as COMSPEC names one: it shows a banner, echoes the first line it reads
+        // after its prompt, then runs "echo off" and the lines after it without echoing them.
+        string comspec = Path.Combine(Path.GetTempPath(), "norvaNixComSpec.sh");
+        File.WriteAllText(comspec, "#!/bin/sh\necho Interpreter\necho\nread l; echo \"/tmp>$l\"\n" +
+                                   "while read l; do [ \"$l\" = exit ] && exit; sh -c \"$l\"; done\n");
+        System.Diagnostics.Process.Start("chmod", "+x " + comspec).WaitForExit();
+        Environment.SetEnvironmentVariable("COMSPEC", comspec);
+
+        var proc = new CommandLineProcess();
+        var lines = new List<string>();
+        var exited = new ManualResetEvent(false);
+        proc.OutputLine += (s, e) => { lock (lines) lines.Add(e.OutputType + ":" + e.Text); };
+        proc.Exited += (s, e) => exited.Set();
+        Assert.True(proc.Start("echo", "a b", true));
+        Assert.True(exited.WaitOne(10000));
+        Assert.Equal(new[] { "StdOut:a b" }, lines);
     }
 }
