@@ -106,7 +106,7 @@ public class CommandLineProcessTests
     }
 
     [Fact]
-    public void ANewCommandWithTheInterpreterFlagLeavesTheEarlierArguments()
+    public void ANewCommandWithTheInterpreterFlagDropsTheEarlierArguments()
     {
         var proc = new CommandLineProcess();
         var lines = new List<string>();
@@ -124,8 +124,8 @@ public class CommandLineProcessTests
     [Fact]
     public void InterpreterModeReportsTheCommandsOutput()
     {
-        // An interpreter as COMSPEC names one: it shows a banner, echoes the first line it reads
-        // after its prompt, then runs "echo off" and the lines after it without echoing them.
+        // The interpreter that COMSPEC names, written here: it shows a banner, echoes the first
+        // line it reads after its prompt, then runs the lines after it without echoing them.
         string comspec = Path.Combine(Path.GetTempPath(), "norvaNixComSpec.sh");
         File.WriteAllText(comspec, "#!/bin/sh\necho Interpreter\necho\nread l; echo \"/tmp>$l\"\n" +
                                    "while read l; do [ \"$l\" = exit ] && exit; sh -c \"$l\"; done\n");
